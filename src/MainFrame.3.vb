@@ -1,0 +1,4 @@
+Partial Public Class MainFrame
+    Inherits System.Windows.Forms.Form
+
+End Class
