@@ -7,8 +7,6 @@ Imports System.IO
 Partial Public Class MainFrame
     Inherits System.Windows.Forms.Form
 
-    Public curNode As Integer            ' current node
-    Public curNodeChild As Integer       ' current child node
     ' @@
     ' @@
 

@@ -2,11 +2,6 @@ Imports System.IO
 Partial Public Class MainFrame
     Inherits System.Windows.Forms.Form
 
-    Dim grp2
-    Dim grp1upd
-    Dim grp2upd
-    Dim psmooth
-
     Private Sub wbd_DocumentCompleted(sender As Object, e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles wbd.DocumentCompleted
         Dim tmp = wbd.Url.ToString
         If InStr(tmp, "p=wrtRdtmg", CompareMethod.Text) > 0 Then
@@ -85,12 +80,6 @@ Partial Public Class MainFrame
             runCode4DTMG(fname2, ret4(3), scid)
         End If
     End Sub
-
-    Private Function isInsideFolder(ByVal baseDir As String, ByVal target As String) As Boolean
-        Dim root As String = Path.GetFullPath(If(String.IsNullOrEmpty(baseDir), "\", baseDir)).TrimEnd("\"c) & "\"
-        Dim full As String = Path.GetFullPath(target)
-        Return full.StartsWith(root, StringComparison.OrdinalIgnoreCase)
-    End Function
 
     Public Sub zipProject()
         If File.Exists(a0.wkpath & "\" & a0.projname & ".zip") Then File.Delete(a0.wkpath & "\" & a0.projname & ".zip")

@@ -101,7 +101,7 @@ Partial Public Class MainFrame
     ''' Only dragVarToTable starts at -1. curNode and curNodeChild start at 0, and the three Object
     ''' fields start as Nothing. Code reading these must allow for those starting values.
     ''' </summary>
-    Public curLstObj As Object = Nothing, curFormObj As Object, curPopSltObj As Object = Nothing, curNode As Integer, curNodeChild As Integer, dragVarToTable As Integer = -1
+    Public curLstObj As Object = Nothing, curPopSltObj As Object = Nothing, curNode As Integer, curNodeChild As Integer, dragVarToTable As Integer = -1
     'dim new class of viewVariables and viewdatadist
     Private m_ChildFormNumber As Int32
     ''' <summary>

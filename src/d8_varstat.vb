@@ -25,7 +25,7 @@ Public Class d8_varstat
     End Sub
 
     Public Sub loadform(importDtmgNumber As Integer, tbname As String, tbidx As Integer)
-        Dim ss, aa() As String
+        Dim ss() As String, aa() As String
         Dim vv As Object
         Dim i As Integer
 

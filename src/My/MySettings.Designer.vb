@@ -38,5 +38,25 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        'the product's web server (a0.wb3w and its fallback a0.wb3wx); by default this machine
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/renvavex/index.php")>  _
+        Public ReadOnly Property ServerUrl() As String
+            Get
+                Return CType(Me("ServerUrl"),String)
+            End Get
+        End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.RenvaVex.My.MySettings
+            Get
+                Return Global.RenvaVex.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

@@ -1,4 +1,0 @@
-Partial Public Class MainFrame
-    Inherits System.Windows.Forms.Form
-
-End Class
