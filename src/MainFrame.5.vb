@@ -208,9 +208,7 @@ Partial Public Class MainFrame
         End If
         statusMessage.Text = txt1
         ' Selection is cleared and vvidx emptied so the next view starts with no variables picked.
-        For i = 0 To varvw.SelectedIndices.Count - 1
-            varvw.Items(varvw.SelectedIndices(i)).Selected = False
-        Next
+        varvw.SelectedIndices.Clear()
         a0.vvidx = ""
     End Sub
     Public Sub formload(ByVal loadIndicator As Integer)

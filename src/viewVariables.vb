@@ -6,7 +6,7 @@
 Public Class viewVariables
     Inherits ListView
 
-    Dim nrow As Integer
+    Dim nrow As Integer, nslt As Integer
     Dim hideIdx As New List(Of Integer)
     Dim hideItm As New List(Of ListViewItem)
 
@@ -25,15 +25,11 @@ Public Class viewVariables
     End Sub
 
     ''' <summary>
-    ''' Number of highlighted variable rows (the "selected variables").
+    ''' Number of variables in the saved selection a0.sltvars (the "selected variables").
     ''' </summary>
     Public ReadOnly Property sltrows() As Integer
         Get
-            Dim i As Integer, n As Integer = 0
-            For i = 0 To Items.Count - 1
-                If Items(i).Selected And Items(i).SubItems(1).Text > "" Then n = n + 1
-            Next
-            Return n
+            Return nslt
         End Get
     End Property
 
@@ -59,11 +55,11 @@ Public Class viewVariables
         BeginUpdate()
         Items.Clear()
         hideIdx.Clear() : hideItm.Clear()
-        nrow = 0
+        nrow = 0 : nslt = 0
         For i = 1 To a0.nnv
             If Trim(a0.vtxt(i)) > "" Then
                 itm = Items.Add(varRow(i))
-                If InStr(s, " " & i & " ") > 0 Then itm.Selected = True
+                If InStr(s, " " & i & " ") > 0 Then itm.Selected = True : nslt = nslt + 1
             End If
         Next
         EndUpdate()
@@ -76,15 +72,15 @@ Public Class viewVariables
     End Sub
 
     ''' <summary>
-    ''' Hides every row that is not highlighted.
+    ''' Hides every row that is not in the saved selection a0.sltvars.
     ''' </summary>
     Public Sub showSltVars()
-        Dim i As Integer
+        Dim i As Integer, s As String = " " & a0.sltvars & " "
         BeginUpdate()
         dropAllCodeRows()
         unHideAllVars()
         For i = Items.Count - 1 To 0 Step -1
-            If Not Items(i).Selected Then
+            If InStr(s, " " & Items(i).SubItems(1).Text & " ") = 0 Then
                 hideIdx.Insert(0, i)
                 hideItm.Insert(0, Items(i))
                 Items.RemoveAt(i)
@@ -251,23 +247,5 @@ Public Class viewVariables
     Private Sub viewVariables_ColumnClick(ByVal sender As Object, ByVal e As ColumnClickEventArgs) Handles MyBase.ColumnClick
         dropAllCodeRows()
         allsubs.SortMyListView(Me, e.Column, False, True, "")
-    End Sub
-
-    ''' <summary>
-    ''' Double-click opens view_inputlabel on the variable, or on the code for a code row.
-    ''' </summary>
-    Private Sub viewVariables_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DoubleClick
-        Dim r As Integer, k As Integer
-        If SelectedIndices.Count = 0 Then Exit Sub
-        r = SelectedIndices(0) : k = r
-        Do While k > 0 And Items(k).SubItems(1).Text = ""
-            k = k - 1
-        Loop
-        view_inputlabel.Show() : view_inputlabel.Focus()
-        If k = r Then
-            view_inputlabel.labelSltVidx(r)
-        Else
-            view_inputlabel.labelSltVcode(k, r - k)
-        End If
     End Sub
 End Class

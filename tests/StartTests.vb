@@ -1,17 +1,11 @@
 Imports System.Reflection
 
 Public Class StartTests
-    'the program's forms of the UI thread
-    Private Shared ReadOnly Property F As Global.RenvaVex.My.MyProject.MyForms
-        Get
-            Return Global.RenvaVex.My.MyProject.Forms
-        End Get
-    End Property
-
     <Fact>
     Public Sub FirstStartOpensA0ThroughTheStartCode()
         UI.Run(Sub()
-                   Dim home As String = UI.NewHome()
+                   F.a0 = Nothing
+                   Dim home As String = NewHome()
                    Dim app As New Global.RenvaVex.My.MyApplication()
                    Dim flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
                    app.GetType.GetMethod("OnCreateMainForm", flags).Invoke(app, Nothing)
