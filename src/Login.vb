@@ -150,7 +150,7 @@ Public Class Login
         Dim c As String
         Dim k As String()
         c = wbChkemail.Url.ToString
-        k = Split(wbChkemail.DocumentText.ToString, "|")
+        k = Split(wbChkemail.DocumentText.ToString & "||", "|")
         If InStr(c, "p=chkRegis", CompareMethod.Text) Then
             lblWarning.Visible = True
             If k(1) <> "0" Then
@@ -163,7 +163,7 @@ Public Class Login
     Private Sub emailCode()
         Dim curEmal_ = txtemal.Text.ToString.Trim.ToUpper
         If curEmal_ <> "" Then
-            If Not IsValidEmail(curEmal_) Then MsgBox("Invalid email address!") : txtemal.Text = ""
+            If Not IsValidEmail(curEmal_) Then MsgBox("Invalid email address!") : txtemal.Text = "" : Exit Sub
             If curEmal <> curEmal_ AndAlso (chkRegis.Checked Or chkChangePWD.Checked) Then
                 Dim act = 1
                 If chkChangePWD.Checked Then act = 2

@@ -82,7 +82,7 @@ Partial Public Class MainFrame
         If File.Exists(fname) Then
             view_text.Text = fname
             Dim tr As New StreamReader(fname, System.Text.Encoding.GetEncoding(rencode))
-            view_text.txt.Text = tr.ReadToEnd().Replace(Chr(10), vbCrLf + Chr(10))
+            view_text.txt.Text = tr.ReadToEnd().Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
             tr.Close()
         Else
             view_text.Text = "File not found"

@@ -21,8 +21,8 @@ Partial Public Class MainFrame
         Refresh()
         Dim DataReader As System.IO.StreamReader
         DataReader = New System.IO.StreamReader(fname, System.Text.Encoding.GetEncoding(allsubs.rencode))
-        ' Each LF becomes CR LF LF, so the multiline TextBox shows the line breaks.
-        txtview.Text = DataReader.ReadToEnd.Replace(vbLf, vbCrLf & vbLf)
+        ' Each line end, LF or CR LF, becomes CR LF, so the multiline TextBox shows the line breaks.
+        txtview.Text = DataReader.ReadToEnd.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
         DataReader.Close()
 
     End Sub

@@ -46,8 +46,8 @@ Partial Public Class MainFrame
                 For ckf = 1 To UBound(ret6) - 1
                     Dim ret7() As String = Split(ret6(ckf), "###FNAME###")
                     If UBound(ret7) = 1 Then
-                        Dim fname As String = a0.wkpath & "\" & Trim(ret4(3)) & "\" & Trim(ret7(0))
-                        If Not isInsideFolder(a0.wkpath, fname) OrElse Not isInsideFolder(a0.wkpath & "\" & Trim(ret4(3)), fname) Then Continue For
+                        Dim fname As String = a0.wkpath & "\datastep\" & Trim(ret7(0))
+                        If Not isInsideFolder(a0.wkpath, fname) OrElse Not isInsideFolder(a0.wkpath & "\datastep", fname) Then Continue For
                         Dim newfile As System.IO.StreamWriter
                         newfile = New System.IO.StreamWriter(fname, False, System.Text.Encoding.GetEncoding(rencode))
                         newfile.WriteLine(Trim(ret7(1))) : newfile.Close()
@@ -117,7 +117,7 @@ Partial Public Class MainFrame
         If targetNode.Parent IsNot Nothing Then Exit Sub
         selnodeIDt = pnodeID : selnodeIDf = selnodeID
         If selnodeIDt = selnodeIDf Then Exit Sub
-        If pnodeID < 2 Then Exit Sub
+        If pnodeID < 2 Or selnodeID < 2 Then Exit Sub
         Dim tbn As String = a0.strtbtitle(selnodeID - 1)
         Dim tbv As String = a0.strtbvset(selnodeID - 1)
         Dim tbr As String = a0.strtbparm(selnodeID - 1)
@@ -202,6 +202,7 @@ Partial Public Class MainFrame
         Dim sr2 = New IO.StreamReader(fname2, System.Text.Encoding.GetEncoding(rencode))
         Dim rcode2 = sr2.ReadToEnd() : sr2.Close()
         Dim tmps = Split(rcode2, "######SELECT.POINTS######")
+        If UBound(tmps) < 2 Then Exit Sub
         Dim newfile As System.IO.StreamWriter
         newfile = New System.IO.StreamWriter(fname2, False, System.Text.Encoding.GetEncoding(rencode))
         newfile.WriteLine(tmps(0))
@@ -240,6 +241,7 @@ Partial Public Class MainFrame
         Dim sr2 = New IO.StreamReader(fname2, System.Text.Encoding.GetEncoding(rencode))
         Dim rcode2 = sr2.ReadToEnd() : sr2.Close()
         Dim tmps = Split(rcode2, "//SWITCH")
+        If UBound(tmps) < 2 Then Exit Sub
         Dim newfile As System.IO.StreamWriter
         newfile = New System.IO.StreamWriter(fname2, False, System.Text.Encoding.GetEncoding(rencode))
         newfile.WriteLine(tmps(0))

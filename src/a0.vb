@@ -116,6 +116,7 @@ Public Class a0
         If IsValidString(tmpuser, ".ABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789_-") = False Then
             MsgBox("Invalid Windows Username: " & tmpuser & vbCrLf & "Please install Empower(R) under another Windows user!")
             Me.Close()
+            Exit Sub
         End If
         myPath = Replace(Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "\RenvaVex", "\", "/")
         myPath0 = Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "\RenvaVex"
@@ -127,11 +128,13 @@ Public Class a0
         If Len(userid) < 12 Then
             MsgBox("Unknown error!")
             Me.Close()
+            Exit Sub
         End If
         msdpath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "\RenvaVex"
         If IsValidString(msdpath, "ABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789.:\/_-") = False Then
             MsgBox("System path:" & msdpath & " contains invalid characters, please change it!")
             Me.Close()
+            Exit Sub
         End If
         msdFName = msdpath & "\Empower(R).msd"
         myVerDate = getverdate()
@@ -201,6 +204,7 @@ Public Class a0
 
         If empowerDate > myVerDate Then
             updateEmpower()
+            If IsDisposed Then Exit Sub
         End If
 
         GetRpackage(wbpackage, RlibraryUpdate, 0)
@@ -460,7 +464,7 @@ Public Class a0
         If UBound(xt) < 1 Then
             Exit Sub
         End If
-        If UBound(xt) < 24 Then
+        If UBound(xt) < 27 Then
             MsgBox(xt(1))
             If InStr(xt(1), "Please update", CompareMethod.Text) > 0 Then
                 updateEmpower()
@@ -494,6 +498,7 @@ Public Class a0
             ssid = revx(xt(21), 0)
             If ssid = 0 Then
                 Me.Close()
+                Exit Sub
             End If
             nprojhost = xt(22)
             ipclient = xt(23)
@@ -506,9 +511,9 @@ Public Class a0
                 startEmpower()
                 Exit Sub
             End If
-            MsgBox("Please connect to internet and login to your account!")
-            relogin()
         End If
+        MsgBox("Please connect to internet and login to your account!")
+        relogin()
     End Sub
     Private Sub wblogin_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles wblogin.DocumentCompleted
         Dim s As String, wbtxt As String
@@ -632,7 +637,7 @@ Public Class a0
                         downloadfiles(Rsrcpath & "library.zip/" & pkgname & ".zip", tmp3, True, True, True)
                     End If
                 Next
-                downloadfiles(Rsrcpath & "xfidPackages" & RdefaultVersion & ".txt", "", False, True, True)
+                downloadfiles(Rsrcpath & "xfidPackages" & Rversion & ".txt", "", False, True, True)
             End If
             sw = New IO.StreamWriter(tmp2, False, System.Text.Encoding.GetEncoding(rencode))
             sw.WriteLine(R1str)
@@ -660,9 +665,9 @@ Public Class a0
                 If Trim(tmpstr(1)) > "" Then
                     tmpstr2 = Split(Trim(tmpstr(1)), ",")
                     For i = 0 To UBound(tmpstr2)
-                        tmp = msdpath & "\" & RdefaultVersion & "\library\" & Trim(tmpstr2(i))
+                        tmp = msdpath & "\" & Rvnum & "\library\" & Trim(tmpstr2(i))
                         Dim Rtmp As String
-                        Rtmp = "\" & RdefaultVersion & "\library"
+                        Rtmp = "\" & Rvnum & "\library"
                         If IO.Directory.Exists(tmp) = False Then
                             downloadfiles(RSourcePath & Rvnum & "/library.zip/" & tmpstr2(i) & ".zip", Rtmp, True, True, False)
                         End If
@@ -727,6 +732,7 @@ Public Class a0
         End If
 
         If newinstall = 1 Then
+            newinstall = 0
             installRpkgs()
         End If
     End Sub
@@ -773,7 +779,7 @@ Public Class a0
             If i > 0 And i < 100 Then
                 'ok
             ElseIf InStr(wbaddress, fname2path(wb3w), CompareMethod.Text) > 0 Then
-                wbterm.DocumentText.Remove(0)
+                wbterm.DocumentText = ""
                 wb3w = wb3wx
             End If
             If chkmsd = True Then

@@ -42,6 +42,7 @@ Public Class view_webshow
         ' Keeps the caller's fpath before it is overwritten, so showOutputs receives the original
         ' value (empty when none was given) and rebuilds the path itself.
         Dim tablename As String = fpath
+        If fpath = "" And MainFrame.trvw.SelectedNode Is Nothing Then fpath = fname2path(pngfname)
         If fpath = "" Then
             fname = fname2name(MainFrame.trvw.SelectedNode.Text)
             fpath = a0.wkpath & "\" & fname
@@ -82,8 +83,9 @@ Public Class view_webshow
         curidx = 0
         Dim pngi As String
         For Each gif In Directory.GetFiles(fpath, tableName & "*.gif") 'get all image output file names of the selected working table 
+            ' Only the first 1000 images are listed and counted, as only 1000 paths are stored in pngf.
+            If npngf = 1000 Then Exit For
             npngf += 1
-            ' npngf counts every file found, but only the first 1000 paths are stored in pngf.
             If npngf <= 1000 Then pngf(npngf) = gif
             ' A case-insensitive match picks the starting image; with no match curidx stays 0 and
             ' the thumbnail page is shown.
@@ -92,6 +94,7 @@ Public Class view_webshow
         Next
 
         For Each pngi In Directory.GetFiles(fpath, tableName & "*.png")
+            If npngf = 1000 Then Exit For
             npngf += 1
             If npngf <= 1000 Then pngf(npngf) = pngi
             If pngfname > "" AndAlso StrComp(pngfname, pngi, vbTextCompare) = 0 Then curidx = npngf
@@ -131,7 +134,7 @@ Public Class view_webshow
             ' Keeps curidx in step when a thumbnail link is clicked; with no match curidx is left
             ' unchanged.
             For i = 0 To npngf
-                If StrComp(url, pngf(i), vbTextCompare) = 0 Then
+                If StrComp(WebBrowser1.Url.LocalPath, pngf(i), vbTextCompare) = 0 Then
                     curidx = i
                     Exit For
                 End If
