@@ -242,6 +242,7 @@ Partial Public Class MainFrame
             varshow = 0
             menuObj(0).DropDownItems(2).Enabled = False 'Import
             menuObj(0).DropDownItems(3).Enabled = False 'Save
+            project_save.Enabled = False 'the designer's Save (its items 2 and 3 are a separator and Import .ini)
         ElseIf (loadIndicator = 1) Then
             If (openBlank) Then
                 Me.SplitContainer2.Visible = True
@@ -260,6 +261,7 @@ Partial Public Class MainFrame
             Next
             menuObj(0).DropDownItems(2).Enabled = True 'Import
             menuObj(0).DropDownItems(3).Enabled = True 'Save
+            project_save.Enabled = True
             mainframe_getdata()
             openBlank = False
             varshow = 2
@@ -501,9 +503,8 @@ Partial Public Class MainFrame
         For i = a0.nv + 1 To a0.nnv
             msd = msd & vbNewLine & a0.vtxt(i)
         Next i
-        ' a0.labf
-        txt1 = ""
-        ' An empty line is always written here, so the lines after it keep their positions.
+        ' the saved selection, read back by openProjectIniFile
+        txt1 = a0.sltvars
         msd = msd & vbNewLine & Trim(txt1)
 
         msd = msd & vbNewLine & a0.yvar & vbNewLine & a0.xvar ' yxcov

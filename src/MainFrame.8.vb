@@ -200,7 +200,7 @@ Partial Public Class MainFrame
         webshow.WebBrowser1.Navigate(a0.wkpath & "\" & a0.projname & "_datadst.htm")
     End Sub
 
-    Sub newproject()
+    Sub newproject() Handles project_new.Click
         Dim bb As MsgBoxResult
         If openBlank = False Then
             If iniChanged() Then
@@ -213,7 +213,7 @@ Partial Public Class MainFrame
         a1_newproject.Focus()
     End Sub
 
-    Sub openproject()
+    Sub openproject() Handles project_open.Click
         Dim bb As MsgBoxResult
         If openBlank = False Then
             If iniChanged() Then
@@ -227,7 +227,7 @@ Partial Public Class MainFrame
         a1_openproject.formload(0)
     End Sub
 
-    Sub importini()
+    Sub importini() Handles project_importINI.Click
         varvw.openderivedvars()
     End Sub
 
@@ -243,7 +243,7 @@ Partial Public Class MainFrame
         End If
     End Sub
 
-    Sub saveproject()
+    Sub saveproject() Handles project_save.Click
         If iniChanged() Then
             saveProject1(True)
         Else
@@ -253,7 +253,7 @@ Partial Public Class MainFrame
         a1_openproject.writemsd()
     End Sub
 
-    Sub exitproject()
+    Sub exitproject() Handles project_exit.Click
         Dim bb As MsgBoxResult
         If openBlank = False Then
             If iniChanged() Then

@@ -84,6 +84,7 @@ Partial Public Class MainFrame
     Public Sub zipProject()
         If File.Exists(a0.wkpath & "\" & a0.projname & ".zip") Then File.Delete(a0.wkpath & "\" & a0.projname & ".zip")
         Dim whichEditor1 As String = a0.myPath0 & "\zip.exe"
+        If Not File.Exists(whichEditor1) Then MsgBox("zip.exe not found!") : Exit Sub
         Dim psiOpt1 As ProcessStartInfo = New ProcessStartInfo
         psiOpt1.FileName = whichEditor1
         psiOpt1.WorkingDirectory = a0.wkpath
@@ -92,7 +93,7 @@ Partial Public Class MainFrame
         proc1.WaitForExit()
         Dim status As Integer = proc1.ExitCode
         proc1.Close()
-        MsgBox(a0.wkpath & "\" & a0.projname & ".zip created!")
+        If status = 0 Then MsgBox(a0.wkpath & "\" & a0.projname & ".zip created!")
     End Sub
 
     Public Sub trvw_ItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles trvw.ItemDrag

@@ -156,7 +156,7 @@ Partial Public Class a1_newproject
             ' Repaints so the running label shows before the R call blocks the form.
             Me.Refresh()
             Dim rrunResult As Integer = MainFrame.runRprogram(a0.wkpath & "\" & dstprogramfname, True, "")
-            If IO.File.Exists(a0.wkpath & "\" & dstprogramfname) Then IO.File.Delete(a0.wkpath & "\" & dstprogramfname)
+            If IO.File.Exists(a0.wkpath & "\" & a0.dstname) Then IO.File.Delete(a0.wkpath & "\" & dstprogramfname)
         End If
         lblRrun.Visible = False
         Me.Refresh()

@@ -136,12 +136,12 @@ Public Class a1_openproject
                         End If
                     End If
                 Else
-                    If Not IO.File.Exists(Temp(0) & "\" & a0.ssdname & ".Rdata") _
+                    If Not IO.File.Exists(a0.wkpath & "\" & a0.ssdname & ".Rdata") _
                         AndAlso IO.File.Exists(Temp(1) & ".Rdata") Then
                         'not copied yet and old data file exists
                         IO.File.Copy(Temp(1) & ".Rdata", a0.wkpath & "\" & a0.ssdname & ".Rdata")
                     End If
-                    If Not IO.File.Exists(Temp(0) & "\" & a0.ssdname & ".Rdata") Then
+                    If Not IO.File.Exists(a0.wkpath & "\" & a0.ssdname & ".Rdata") Then
                         MsgBox("Please copy the original data file: " & Temp(1) & ".Rdata to " & a0.wkpath, , "Data file not found")
                         Exit Function
                     End If
