@@ -270,21 +270,14 @@ Public Class var_categorize
         rs = nvname & Chr(0) & "2" & Chr(0) & "0" & vbTab & "1"
         rs = rs + Chr(0) & stmtline1
         rs = rs + Chr(0) + ovlbl & " dichotomized" & Chr(0)
-        ' For position 0 the order of the two value labels depends on whether the percentile is
-        ' above 50.
-        If direction = 0 Then
-            If CDbl(txtpctl.Text.Trim) > 50 Then
-                rs = rs & "<= " & txtpctl.Text & " percentile" + vbTab + "> " & txtpctl.Text & " percentile"
-            Else
-                rs = rs & ">= " & txtpctl.Text & " percentile" + vbTab + "< " & txtpctl.Text & " percentile"
-            End If
-        ElseIf direction = 1 Then
+        ' Code 1 is the chosen comparison (Yes), code 0 the other side.
+        If direction = 3 Then
             rs = rs & ">= " & txtpctl.Text & " percentile" + vbTab + "< " & txtpctl.Text & " percentile"
         ElseIf direction = 2 Then
             rs = rs & "> " & txtpctl.Text & " percentile" + vbTab + "<= " & txtpctl.Text & " percentile"
-        ElseIf direction = 3 Then
+        ElseIf direction = 0 Then
             rs = rs & "< " & txtpctl.Text & " percentile" + vbTab + ">= " & txtpctl.Text & " percentile"
-        ElseIf direction = 4 Then
+        ElseIf direction = 1 Then
             rs = rs & "<= " & txtpctl.Text & " percentile" + vbTab + "> " & txtpctl.Text & " percentile"
         End If
         pctlvar = rs
@@ -435,6 +428,7 @@ Public Class var_categorize
 
             End If
             If chksegments.Checked Then
+                segmentcodes(oName, nName)
                 Dim segline1 As String = lblcodesegment1.Text, segline2 As String = lblcodesegment2.Text, segline3 As String = lblcodesegment3.Text
                 ' Segment names come from the label text split on ";", two names for one cut point
                 ' and three for two.
@@ -666,14 +660,20 @@ Public Class var_categorize
     ''' unchecked again.
     ''' </summary>
     Private Sub chksegments_CheckedChanged(sender As Object, e As EventArgs) Handles chksegments.CheckedChanged
+        segmentcodes(lbloldvname.Text.ToString.Trim.ToUpper, lblnewnamecutpoints.Text.Trim.ToUpper)
+    End Sub
+
+    ''' <summary>
+    ''' Segment names and formulas of variable validname cut into origname. Save builds them again
+    ''' for each variable from the sorted cut points.
+    ''' </summary>
+    Private Sub segmentcodes(validname As String, origname As String)
         If chksegments.Checked Then
             Dim tmp As String() = Split(txtcutpoints.Text.Trim, ",")
             Dim numCutPoints As Integer = UBound(tmp)
             If numCutPoints > 1 Then
                 chksegments.Checked = False : Exit Sub
             End If
-            Dim validname As String = lbloldvname.Text.ToString.Trim.ToUpper
-            Dim origname As String = lblnewnamecutpoints.Text.Trim.ToUpper
             Dim newname As String = origname & ".SEG1; " & origname & ".SEG2"
             If numCutPoints = 1 Then
                 newname = newname + "; " + origname & ".SEG3"

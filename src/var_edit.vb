@@ -201,6 +201,16 @@ Public Class var_edit
     End Function
 
 
+    ''' <summary>
+    ''' A typed comparison (">100", "==200", "!=3") follows the variable name. A whole condition
+    ''' written by sltcondition ("(AGE>100)", "!is.na(AGE)") is kept as it is, and an empty box
+    ''' gives no condition.
+    ''' </summary>
+    Private Function cond2R(oname As String, cond As String) As String
+        If cond Like "[<>=]*" Or cond Like "!=*" Then Return oname + cond
+        Return cond
+    End Function
+
     Sub saveDerived()
 
         Dim newvar As String = ""
@@ -230,23 +240,22 @@ Public Class var_edit
             If chkna1.Checked Then
                 condString1 = "is.na(" + oname + ")"
             Else
-                ' The condition text is appended straight to the variable name, so ">100" becomes
-                ' "AGE>100".
-                condString1 = oname + txtcond1.Text.Trim
+                ' A typed comparison is put after the variable name, so ">100" becomes "AGE>100".
+                condString1 = cond2R(oname, txtcond1.Text.Trim)
             End If
 
 
             If chkna2.Checked Then
                 condString2 = "is.na(" + oname + ")"
             Else
-                condString2 = oname + txtcond2.Text.Trim
+                condString2 = cond2R(oname, txtcond2.Text.Trim)
             End If
 
 
             If chkna3.Checked Then
                 condString3 = "is.na(" + oname + ")"
             Else
-                condString3 = oname + txtcond3.Text.Trim
+                condString3 = cond2R(oname, txtcond3.Text.Trim)
             End If
 
             Dim nvalue1 As String = txtnv1.Text.Trim

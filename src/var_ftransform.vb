@@ -351,7 +351,7 @@ Public Class var_ftransform
     End Sub
     Private Sub btnsave_Click(sender As Object, e As EventArgs) Handles btnsave.Click
         ' With no option picked, nothing is added.
-        If curchk Is Nothing Then
+        If curchk Is Nothing OrElse Not curchk.checked Then
             Me.Close()
             Exit Sub
         End If
@@ -435,11 +435,11 @@ Public Class var_ftransform
                 Case "chk2str"
                     If txtstrl.Text.Trim > "" Then
                         ' Left-pads with the prefix text up to the given length. Example: prefix
-                        ' 0, length 6, value 123 gives max(3,6)-3 = 3 pad characters, so "000123".
+                        ' 0, length 6, value 123 gives pmax(3,6)-3 = 3 pad characters, so "000123".
                         ' A value of 7 characters gets 0 pad characters and stays unchanged.
                         newname_ = "paste(substr(rep(paste(rep(""" + txtstrc.Text.Trim + """, "
                         newname_ = newname_ + txtstrl.Text + "), collapse = """"), length(" + vname + ")), 1, "
-                        newname_ = newname_ + "max(nchar(" + vname + ")," + txtstrl.Text + ") - nchar(" + vname + ")), " + vname + ", sep = """")"
+                        newname_ = newname_ + "pmax(nchar(" + vname + ")," + txtstrl.Text + ") - nchar(" + vname + ")), " + vname + ", sep = """")"
                     Else
                         newname_ = "paste(" + vname + ")"
                     End If
@@ -461,7 +461,7 @@ Public Class var_ftransform
                     ' Spaces are removed, so "Y, M, D, W" becomes "Y,M,D,W". The letters are both
                     ' column names of tmp and suffixes of the new names.
                     Dim fmt As String = txtformula.Text.Replace(" ", "")
-                    If Trim(fmt(0)) > "" Then
+                    If Trim(fmt) > "" Then
                         Dim cals As String = "gsub("" "", """",c(""" + Replace(Trim(fmt), ",", """,""") + """))"
                         ' The extra NA column keeps tmp a matrix when only one letter is given. R
                         ' drops a one-column selection to a vector, and tmp[,k] below needs a
@@ -507,10 +507,8 @@ Public Class var_ftransform
                             MainFrame.varvw.addNewVariable(a0.nnv, True)
                         Next
                     End If
-                    ' An empty expression makes the check below close the dialog. The part
-                    ' variables are already registered, and the loop ends after the first selected
-                    ' variable.
-                    newname_ = "" 'no return
+                    ' The part variables are registered; the next selected variable follows.
+                    Continue For
                 Case "chkchgtype"
                     If numcode Then
                         newname_ = "as.numeric(as.character(" + vname + "))"
@@ -551,9 +549,9 @@ Public Class var_ftransform
                     newname_ = "countTotal(" + vname + ", " + id2 + ")"
                     newlbl_ = vlabel + " sum"
                 Case "chkrescale"
-                    ' Min-max rescale to 0..1. Example: 2,5,10 gives 0, 0.375, 1. A constant
-                    ' column gives 0/0.
-                    newname_ = "scale(" + vname + ",center=min(" + vname + ",na.rm=TRUE),scale=diff(range(" + vname + ",na.rm=TRUE)))"
+                    ' Min-max rescale to txtrescale0..txtrescale1. Example: 2,5,10 to 0..1 gives 0,
+                    ' 0.375, 1. A constant column gives 0/0.
+                    newname_ = txtrescale0.Text.Trim + "+(" + txtrescale1.Text.Trim + "-" + txtrescale0.Text.Trim + ")*scale(" + vname + ",center=min(" + vname + ",na.rm=TRUE),scale=diff(range(" + vname + ",na.rm=TRUE)))"
                     newlbl_ = vlabel + " rescaled"
                 Case "chk2percentile"
                     ' (rank-1)/(n-1) with n the non-missing count; NA stays NA. Example:
@@ -586,7 +584,8 @@ Public Class var_ftransform
                     Dim strtm As String = Trim(txtzstratum.Text)
                     Dim zmean As String = Trim(txtzsmean.Text)
                     Dim zsd As String = Trim(txtzssd.Text)
-                    Dim zref = txt2Rformula(Trim(txtzsref.Text), True)
+                    ' zref goes into a double-quoted R string, so its own quotes become single ones.
+                    Dim zref = Replace(txt2Rformula(Trim(txtzsref.Text), True), """", "'")
                     ' Mean, SD and stratum lists go unquoted into c(), so they must be
                     ' comma-separated R values, one per stratum.
                     newname_ = "zscorevname(""" + vname + """, """ + byv + """, " + "c(" + zmean + "), c(" + zsd + "), """ & zref & """, c(" & strtm & "))"
@@ -668,14 +667,15 @@ Public Class var_ftransform
     Private Sub lbloldname_Click(sender As Object, e As EventArgs) Handles lbloldname.Click
         Dim xloc As Integer = Me.Location.X + Me.Width
         Dim yloc As Double = Me.Location.Y + Int(Me.Height / 2)
-        ' Picking a name resets the selection to that single variable. The new-name label is left
-        ' as it was.
+        ' Picking a name resets the selection to that single variable; a "*" in the new name
+        ' becomes that name.
         Dim ovarname As String = InputBox("Enter old variable name ==>", "", "", xloc, yloc)
         ovarname = ovarname.ToUpper.Trim
         If ovarname <> "" Then
             If IsVNameExist(ovarname) Then
                 lbloldname.Text = ovarname
                 ntmpv = 1
+                lblnewname.Text = Replace(lblnewname.Text, "*", ovarname)
                 Dim myvtxt() As String = Split(a0.vtxt(varname2varid(ovarname)), vbNullChar)
                 vnm(0) = myvtxt(0)
                 vlbl(0) = myvtxt(4)

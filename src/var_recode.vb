@@ -15,6 +15,8 @@ Public Class var_recode
         oneoldcode = oneoncode
         ' "." in the list stands for missing and is written to R as NA.
         If oneoncode = "." Then oneoncode = "NA"
+        ' The distinct-code list holds the codes unquoted, as they are compared below.
+        newcode(1) = oneoncode
         ' Codes that are neither numeric nor NA are quoted as R strings.
         If Not IsNumeric(oldcode) And oldcode <> "NA" Then
             oldcode = Chr(34) & oldcode & Chr(34)
@@ -24,7 +26,6 @@ Public Class var_recode
             oneoncode = Chr(34) & oneoncode & Chr(34)
             oneoldcode = Chr(34) & oneoldcode & Chr(34)
         End If
-        newcode(1) = oneoncode
         Dim tmpcode As String
         Dim strcode As String
         Dim found As Integer
@@ -56,7 +57,7 @@ Public Class var_recode
 
             tmpcode = lstnewcode.Items(i).ToString.Trim
             If tmpcode = "." Then tmpcode = "NA"
-            If onum2 Then
+            If onum2 Or tmpcode = "NA" Then
                 oneoncode = oneoncode & " " & tmpcode
                 oneoldcode = oneoldcode & "," & tmpcode
             Else

@@ -13,7 +13,7 @@ Public Class vchg_yvar
                 If m_link = "identity" OrElse MsgBox("Default link function is identity, do you want to change to the default?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then GoTo fml_valid
                 cbxlink.Text = "identity"
                 GoTo fml_valid
-            Case "quasigaussian"
+            Case "quasigaussian", "quasi"
                 If m_link = "identity" OrElse MsgBox("Default link function is identity, do you want to change to the default?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then GoTo fml_valid
                 cbxlink.Text = "identity"
                 GoTo fml_valid
@@ -113,15 +113,15 @@ fml_valid:
         MsgBox(altext, , "Distribution family and like functions")
     End Sub
     ''' <summary>
-    ''' Picks the default link whenever the family changes; a family with no default here, such as
-    ''' "quasi", blanks the link.
+    ''' Picks the default link whenever the family changes; a family with no default here, such as a
+    ''' typed unknown one, blanks the link.
     ''' </summary>
     Private Sub dist2Link()
         Dim m_fml As String = Split(cbxdist.Text, ":")(0).ToLower().Trim()
         Select Case m_fml
             Case "gaussian"
                 cbxlink.Text = "identity"
-            Case "quasigaussian"
+            Case "quasigaussian", "quasi"
                 cbxlink.Text = "identity"
             Case "binomial"
                 cbxlink.Text = "logit"

@@ -24,6 +24,8 @@ Public Class view_inputlabel
         ' The history is kept only while this form is open.
         txthis = ""
         curcodeidx = 0
+        ' Opened from the menu, it starts at the first highlighted row of the variable list.
+        If MainFrame.varvw.SelectedIndices.Count > 0 Then labelSltVidx(MainFrame.varvw.SelectedIndices(0))
     End Sub
 
 
@@ -110,6 +112,8 @@ Public Class view_inputlabel
         Dim j, k, m As Integer
         f = Split(vv, vbNullChar)
         f(0) = f(0).ToUpper
+        ' Blank code labels (e.g. a "To search" variable of var_ftransform) are the codes themselves.
+        If f(1) > 0 And Trim(f(5)) = "" Then f(5) = f(2)
         vc = Split(f(2), vbTab)
         vb = Split(f(5), vbTab)
 
