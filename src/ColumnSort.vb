@@ -49,6 +49,7 @@ End Class
 ''' <summary>
 ''' SortOrder here resolves to System.Windows.Forms.SortOrder. String comparison puts "10" before
 ''' "9", so numeric columns need ListViewNumericSort.
+''' Trimmed texts compare ordinally, as VB's = < > do, so textMatch's ID walks agree with this order.
 ''' </summary>
 Public Class ListViewStringSort
     Implements System.Collections.IComparer
@@ -71,10 +72,10 @@ Public Class ListViewStringSort
         CType(y, ListViewItem)
         Dim retval As Integer
         If mSortColumn = 0 Then
-            retval = lvi1.Text.CompareTo(lvi2.Text)
+            retval = String.CompareOrdinal(lvi1.Text.Trim, lvi2.Text.Trim)
         Else
-            retval = lvi1.SubItems(mSortColumn).Text.CompareTo( _
-            lvi2.SubItems(mSortColumn).Text)
+            retval = String.CompareOrdinal(lvi1.SubItems(mSortColumn).Text.Trim, _
+            lvi2.SubItems(mSortColumn).Text.Trim)
         End If
         If (mSortOrder = SortOrder.Descending) Then
             Return -retval

@@ -19,7 +19,7 @@ Public Class dataview
 L0:
 100:
         ' Closing only hides this form, so this hides the window rather than disposing it.
-        If sucessopenned = False Then MsgBox("File is open, please close it and read it again!") : Me.Close()
+        If sucessopenned = False Then MsgBox("File is open, please close it and read it again!") : Me.Close() : Exit Sub
         On Error Resume Next
         curFile = tdtFilename
         If txtfname = "" Then
@@ -61,13 +61,13 @@ L0:
             maxNum = ln - 1
         Else
             readAll = True
-            ' Smaller files are read whole and split on CR LF.
-            t = Split(txtstr.ReadToEnd, vbNewLine)
+            ' Smaller files are read whole and split on CR LF or LF.
+            t = Split(Replace(txtstr.ReadToEnd, vbNewLine, vbLf), vbLf)
             maxNum = UBound(t)
         End If
         txtstr.Close()
         ' Trailing blank lines are dropped from the row count.
-        While Trim(t(maxNum)) = ""
+        While maxNum >= 0 AndAlso Trim(t(maxNum)) = ""
             maxNum -= 1
         End While
 
@@ -252,6 +252,7 @@ L0:
         OpenFileDialog1.Title = "Save to a file"
         OpenFileDialog1.ShowDialog()
         Dim fname As String = OpenFileDialog1.FileName.Trim
+        If fname = "" Then Exit Sub
         Me.Text = "Write to " & fname
         Dim maxrow As Integer = lstdata.Items.Count - 1
         Dim maxcol As Integer = lstdata.Columns.Count - 1

@@ -151,9 +151,9 @@ Public Class dlm2Data
                 linesRead = nlinefileread - 1
             Else
                 readAll = True
-                ' Split is on CR+LF only; a trailing CR+LF gives an empty last element, removed
+                ' Split is on CR+LF or LF; a trailing line end gives an empty last element, removed
                 ' below.
-                txtline = Split(reader0.ReadToEnd, vbCrLf)
+                txtline = Split(Replace(reader0.ReadToEnd, vbCrLf, vbLf), vbLf)
                 linesRead = UBound(txtline)
                 For i = 0 To linesRead
                     lsttxtline.Items.Add(txtline(i))
@@ -355,10 +355,11 @@ Public Class dlm2Data
         ' message.
         On Error Resume Next
 
-        ' n0 is the next txtline index not yet shown, taking each shown row as one source line.
-        ' Example: obs1line 3 and 10 rows shown gives 13. Only lines from n0 on are parsed, so
-        ' showdata appends rather than rebuilds.
-        Dim n0 As Integer = lvw.Items.Count + obs1line      ' # of lines alread imported
+        ' n0 is the next txtline index not yet shown, read from the last row's label (blank lines
+        ' have no row). Example: obs1line 3 and a last label of 10 gives 13. Only lines from n0 on
+        ' are parsed, so showdata appends rather than rebuilds.
+        Dim n0 As Integer = obs1line      ' # of lines alread imported
+        If lvw.Items.Count > 0 Then n0 = obs1line + CInt(lvw.Items(lvw.Items.Count - 1).Text)
         Dim n1 As Integer = linesRead
         If lastline > 0 Then n1 = Math.Min(n1, lastline)
         Dim dlmrep As String = setDLMrep(txtdelim)
@@ -388,11 +389,10 @@ Public Class dlm2Data
                 End If
             Next
         Else
-            ' When the last line moves up, items are removed at the same position until every row
-            ' past n1 is gone; removals past the end are absorbed by On Error Resume Next.
-            For i = n1 To n0
-                lvw.Items.RemoveAt(n1 - obs1line + 1)       ' 2.10.29
-            Next
+            ' When the last line moves up, rows whose line lies past n1 are removed from the end.
+            Do While lvw.Items.Count > 0 AndAlso CInt(lvw.Items(lvw.Items.Count - 1).Text) > n1 - obs1line + 1
+                lvw.Items.RemoveAt(lvw.Items.Count - 1)       ' 2.10.29
+            Loop
         End If
         If ndiffrows > 0 Then MsgBox(ndiffrows & " lines had different number of fields, line number:" & vbCrLf & diffrowstxt)
         If nbline > 0 Then MsgBox(nbline & " blank lines removed")
@@ -535,7 +535,7 @@ Public Class dlm2Data
 
     Sub pasteText()
         Dim tlines() As String
-        tlines = Split(Clipboard.GetText().ToString.Trim(), vbCrLf)
+        tlines = Split(Replace(Clipboard.GetText().ToString.Trim(), vbCrLf, vbLf), vbLf)
         ' Grown to fit every pasted line; blank lines are skipped, so trailing slots may stay
         ' unused.
         ReDim Preserve txtline(lsttxtline.Items.Count + UBound(tlines))
@@ -677,8 +677,8 @@ Public Class dlm2Data
         Dim clexls As String = ""
         Dim colssave(jsave) As Integer
         Dim jj As Integer = 0
-        For j = 1 To lvw.Columns.Count - 1
-            If colsxls(j) >= 0 Then                 ' this column is in the follow
+        For j = 0 To lvw.Columns.Count - 1
+            If colsxls(j) > 0 Then                 ' this column is in the follow
                 jj = jj + 1
                 If clexls > "" Then clexls = clexls & vbTab
                 clexls = clexls & lvw.Columns(colsxls(j)).Text.Trim
@@ -738,7 +738,7 @@ Public Class dlm2Data
                         outRecords.Text = "Output records: " & i : StatusStrip1.Refresh()   ' 20.3.7: update status every 100 records
                     End If
                     If lastline > 0 Then
-                        If i >= lastline Then Exit While
+                        If i >= lastline - obs1line + 1 Then Exit While
                     End If
                 End While
 

@@ -38,9 +38,9 @@ Public Class textMatch
         txtoutfname.Text = "Output to: " + outxlsname
         fname = ""
         fname2 = ""
-        idcol = 0
+        idcol = -1
         id = ""
-        idcol2 = 0
+        idcol2 = -1
         id2 = ""
         delColConfirm = True
         delRowConfirm = True
@@ -82,6 +82,7 @@ L0:
             lvw.Items.Clear()
             lvw.Columns.Clear()
             colReorder = False
+            id = "" : idcol = -1
             txtline = Trim(openFile.ReadLine)
             If txtline = "" Then
                 MsgBox(thetxtfile & " is blank")
@@ -114,6 +115,7 @@ L0:
             lvw2.Items.Clear()
             lvw2.Columns.Clear()
             colReorder2 = False
+            id2 = "" : idcol2 = -1
             txtline = Trim(openFile.ReadLine)
             If txtline = "" Then
                 MsgBox(thetxtfile & " is blank")
@@ -477,6 +479,7 @@ L0:
             For i = max To lvw2.Columns.Count - 1
                 lvw.Columns.Add(lvw2.Columns(cOrder2(i)).Text)
             Next
+            setColOrder(1)
         End If
         ' After any reorder or column delete, rows are rebuilt: each new row starts as a blank
         ' copy with one cell per table-1 column. The cell at table-2 display position k goes to
@@ -495,9 +498,9 @@ L0:
             Next
             lvw2.Items.Clear()
         Else
-            For Each itm In lvw2.Items
+            For Each itm In New ArrayList(lvw2.Items)
                 ' A ListViewItem can belong to only one ListView, so it is removed from table 2
-                ' before being added to table 1.
+                ' before being added to table 1. The loop runs over a copy of the list.
                 lvw2.Items.Remove(itm)
                 lvw.Items.Add(itm)
             Next
@@ -776,7 +779,7 @@ L0:
         End If
     End Sub
     ''' <summary>
-    ''' Pastes clipboard text whose first line holds the titles. Lines are split on CR LF only, and
+    ''' Pastes clipboard text whose first line holds the titles. Lines are split on CR LF or LF, and
     ''' the delimiter is detected on the first line.
     ''' </summary>
     Public Sub pasteText()
@@ -788,7 +791,7 @@ L0:
         If pastIdx = 0 Then Exit Sub
         txt = Clipboard.GetText().ToString.Trim
         If txt = "" Then Exit Sub
-        arrtxt = Split(txt, vbCrLf)
+        arrtxt = Split(Replace(txt, vbCrLf, vbLf), vbLf)
         delm = getDelim(arrtxt(0))
         If pastIdx = 1 Then
             lvw.Columns.Clear()
@@ -821,7 +824,7 @@ L0:
         If pastIdx = 0 Then Exit Sub
         txt = Clipboard.GetText().ToString.Trim
         If txt = "" Then Exit Sub
-        arrtxt = Split(txt, vbCrLf)
+        arrtxt = Split(Replace(txt, vbCrLf, vbLf), vbLf)
         delm = getDelim(arrtxt(0))
         If pastIdx = 1 Then
             If lvw.Columns.Count = 0 Then

@@ -78,11 +78,11 @@ Public Class textTrim
                 Next i
             End If
 
-            ' The text is split on CR LF only, and blank lines are not stored.
-            txtlinet = Split(txtstring, Chr(13) & Chr(10))
+            ' The text is split on CR LF or LF, and blank lines are not stored.
+            txtlinet = Split(Replace(txtstring, Chr(13) & Chr(10), Chr(10)), Chr(10))
             ReDim Preserve txtline(maxlines + UBound(txtlinet) + 1)
             ' Setting -1 makes the first pasted line index 0 when nothing is stored yet.
-            If maxlines = 0 Then maxlines = -1
+            If lsttxtline.Items.Count = 0 Then maxlines = -1
             For i = 0 To UBound(txtlinet)
                 If Trim(txtlinet(i)) > "" Then
                     maxlines = maxlines + 1
@@ -247,7 +247,7 @@ L0:
         If lsttxtline.SelectedIndex >= 0 Then                   'set var name if a line of lsttxtline selected
             lvw.Items.Clear()
             lvw.Columns.Clear()
-            varline = lsttxtline.SelectedIndex
+            varline = CInt(Split(lsttxtline.SelectedItem.ToString, ":")(0))
             obs1line = -1
             lastline = 0
             showlvwColumn(txtline(varline), False)
@@ -257,7 +257,7 @@ L0:
     Sub setobs1()          'Set the first data line
 
         If lsttxtline.SelectedItems.Count = 1 Then
-            If lsttxtline.SelectedIndex > varline Then          '1st data line should after variable name line
+            If CInt(Split(lsttxtline.SelectedItem.ToString, ":")(0)) > varline Then          '1st data line should after variable name line
                 lvw.Items.Clear()
                 ' The line number is taken from the item text rather than SelectedIndex, because
                 ' the list box index can differ from the txtline index once lines were deleted.
@@ -277,7 +277,7 @@ L0:
 
         If lsttxtline.SelectedItems.Count = 1 Then
 
-            If lsttxtline.SelectedIndex >= obs1line Then
+            If CInt(Split(lsttxtline.SelectedItem.ToString, ":")(0)) >= obs1line Then
                 Dim i As String
                 i = Split(lsttxtline.SelectedItem.ToString, ":")(0)
                 If i <> lastline Then
@@ -840,8 +840,8 @@ L0:
         Dim outcolumn(outcolindex) As Integer               'Outcolumn(i): display order of varible in varnameline and output file
         Dim outputCol As Integer
         outputCol = 0
-        For i As Integer = 1 To lvw.Columns.Count - 1
-            If outcols(i) >= 0 Then
+        For i As Integer = 0 To lvw.Columns.Count - 1
+            If outcols(i) > 0 Then
                 outputCol = outputCol + 1
                 If varnameline > "" Then varnameline = varnameline & vbTab
                 varnameline = varnameline & lvw.Columns(outcols(i)).Text.Trim
@@ -858,16 +858,19 @@ L0:
         If Me.txtfname > "" And Not readAll Then
             Dim sr As New System.IO.StreamReader(txtfile0, System.Text.Encoding.GetEncoding(rencode))
             Dim sw As New System.IO.StreamWriter(outxlsname, False, System.Text.Encoding.GetEncoding(rencode))
-            For do_line = 0 To obs1line - 1
-                sr.ReadLine()
-            Next
+            ' obs1line counts the non-blank lines above the first data line.
+            do_line = 0
+            Do While do_line < obs1line And sr.Peek() <> -1
+                If sr.ReadLine().Trim > "" Then do_line = do_line + 1
+            Loop
             sw.WriteLine(varnameline)
             Dim Lst_out As Integer = 0
             Dim s As String = ""
             Do While sr.Peek() <> -1
+                Dim txtms As String = removeQuotedDlm(sr.ReadLine(), txtdelim, dlmoutrep)
+                If txtms.Trim = "" Then Continue Do
                 Lst_out = Lst_out + 1
 
-                Dim txtms As String = removeQuotedDlm(sr.ReadLine(), txtdelim, dlmoutrep)
                 ' A tab left inside a field would split it in the tab-delimited output, so tabs
                 ' are dropped unless tab is the input delimiter.
                 If txtdelim <> vbTab Then txtms = txtms.Replace(vbTab, "")
@@ -875,6 +878,8 @@ L0:
                 ' with lvw column k (column 0 is the row-number column). For example, "a,b,c"
                 ' becomes "1,a,b,c" and dataline(1) = "a" feeds column 1.
                 dataline = Split(Lst_out & txtdelim & txtms, txtdelim)
+                ' A short row gets empty cells, so later cells stay under their titles.
+                ReDim Preserve dataline(nInputCol)
                 s = dataline(outcolumn(1))
                 For i As Integer = 2 To outcolindex
                     s = s & vbTab & dataline(outcolumn(i))
@@ -906,9 +911,12 @@ L0:
             Dim y As Integer = maxlines
             If lastline > 0 Then y = lastline
             For i As Integer = obs1line To y
+                ' Lines deleted from the list are blank and are not output.
+                If txtline(i).Trim = "" Then Continue For
                 Dim txtms As String = removeQuotedDlm(txtline(i), txtdelim, dlmoutrep)
                 If txtdelim <> vbTab Then txtms = txtms.Replace(vbTab, "")
                 dataline = Split(Lst_out & txtdelim & txtms, txtdelim)
+                ReDim Preserve dataline(nInputCol)
                 s = dataline(outcolumn(1))
                 For j As Integer = 2 To outcolindex
                     s = s & vbTab & dataline(outcolumn(j))
