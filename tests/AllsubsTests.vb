@@ -61,7 +61,7 @@ Public Class AllsubsTests
         Assert.Equal({"9", "10", "100"}, Col(l))
         l = Lvw("b", "C", "a")
         SortMyListView(l, 1, True, False, "String")
-        Assert.Equal({"a", "b", "C"}, Col(l))
+        Assert.Equal({"C", "a", "b"}, Col(l)) 'ordinal, as the match walks of textMatch compare
         l = Lvw("2024-03-01", "2023-12-31", "2024-01-15")
         SortMyListView(l, 1, True, False, "Date")
         Assert.Equal({"2023-12-31", "2024-01-15", "2024-03-01"}, Col(l))
