@@ -25,6 +25,8 @@ Partial Public Class MainFrame
         ' Clearing Panel2 above also removed SplitContainer2, so it is added back.
         SplitContainer1.Panel2.Controls.Add(SplitContainer2)
         SplitContainer2.Dock = DockStyle.Fill
+        ' A form docked in a panel is not top-level (nor an MDI child: Mono keeps those in the MdiClient).
+        formObj.TopLevel = False
         formObj.Visible = True
         Dim fname As String = formObj.name.ToString.Trim
         SplitContainer2.Panel1.Controls.Add(formObj)

@@ -1,17 +1,17 @@
 Public Class ObjectFinder
 
     ''' <summary>
-    ''' Names without a dot get the entry assembly name as a prefix. Any failure, including an
+    ''' Names without a dot get the program's assembly name as a prefix. Any failure, including an
     ''' unknown type, returns Nothing instead of throwing.
     ''' </summary>
     Public Shared Function CreateObjectInstance(ByVal objectName As String) As Object
         Try
             If objectName.LastIndexOf(".") = -1 Then
                 ' Named type object has no namespace, use default executable namespace instead..
-                objectName = Reflection.Assembly.GetEntryAssembly.GetName.Name & "." & objectName
+                objectName = GetType(ObjectFinder).Assembly.GetName.Name & "." & objectName
             End If
 
-            Return Reflection.Assembly.GetEntryAssembly.CreateInstance(objectName)
+            Return GetType(ObjectFinder).Assembly.CreateInstance(objectName)
         Catch ex As Exception
             Return Nothing
         End Try

@@ -5,9 +5,12 @@ Public Class cond_compare
     ''' This is True while the list is sorted by name, so the next Name click reverts to column 0.
     ''' </summary>
     Private sortvname As Boolean
+    ' False when getCondExpression stopped at a failed check; OK then keeps the dialog open.
+    Private condOK As Boolean
     Private Sub OK_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OK_Button.Click
 
         getCondExpression()
+        If Not condOK Then Exit Sub
 
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
@@ -20,6 +23,7 @@ Public Class cond_compare
     Private Sub getCondExpression()
         Dim LeftIfs As Integer = 0
         Dim RightIfs As Integer = 0
+        condOK = False
 
 
         '1) check matching "(" and ")"
@@ -187,6 +191,7 @@ Public Class cond_compare
         End If
         Me.txtcond.Text = condline
         Me.txtcond.Refresh()
+        condOK = True
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click

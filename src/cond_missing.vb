@@ -1,6 +1,9 @@
 Public Class cond_missing
+    ' False when getCondExpression stopped at a failed check; OK then keeps the dialog open.
+    Private condOK As Boolean
     Private Sub OK_Button_Click(sender As System.Object, e As System.EventArgs) Handles OK_Button.Click
         getCondExpression()
+        If Not condOK Then Exit Sub
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
@@ -13,6 +16,7 @@ Public Class cond_missing
         ' slot 1 with ")" on slots 2 and 3 passes as 2 = 2.
         Dim nlb As Integer = 0
         Dim nrb As Integer = 0
+        condOK = False
         If cbxvar1.Text = "(" Then nlb += 1
         If cbxvar1.Text = "((" Then nlb += 2
         If cbxvar2.Text = "(" Then nlb += 1
@@ -102,6 +106,7 @@ Public Class cond_missing
         End If
         txtcond.Text = conds
         txtcond.Refresh()
+        condOK = True
 
     End Sub
     ''' <summary>

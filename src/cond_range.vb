@@ -10,10 +10,13 @@ Public Class cond_range
     ''' the index column (0).
     ''' </summary>
     Dim sortvname As Boolean
+    ' False when getCondExpression stopped at a failed check; OK then keeps the dialog open.
+    Dim condOK As Boolean
 
     Private Sub OK_Button_Click(sender As System.Object, e As System.EventArgs) Handles OK_Button.Click
         ' Builds the expression into txtcond before the dialog closes with OK.
         getCondExpression()
+        If Not condOK Then Exit Sub
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
@@ -29,6 +32,7 @@ Public Class cond_range
         ' 1 with ")" on rows 2 and 4 passes, because 2 = 1 + 1.
         Dim nn1 As Integer = 0
         Dim nn2 As Integer = 0
+        condOK = False
         If cbxvar1.Text = "(" Then nn1 = nn1 + 1
         If cbxvar1.Text = "((" Then nn1 = nn1 + 2
         If cbxvar2.Text = "(" Then nn1 = nn1 + 1
@@ -261,6 +265,7 @@ Public Class cond_range
         End If
         txtcond.Text = v1
         txtcond.Refresh()
+        condOK = True
 
     End Sub
 

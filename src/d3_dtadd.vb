@@ -100,7 +100,7 @@ Public Class d3_dtadd
             For i = 0 To UBound(aa)
                 itemx = New ListViewItem(aa(i))
                 If app = 2 Then
-                    itemx.SubItems.Add(Replace(Mid(strval(2), i + 1, 1), "2", ".", 1, -1))
+                    itemx.SubItems.Add(Replace(Mid(strval(2), i + 2, 1), "2", ".", 1, -1))
                 Else
                     itemx.SubItems.Add(" ")
                 End If
@@ -130,7 +130,6 @@ Public Class d3_dtadd
     End Sub
 
     Private Sub me_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        Me.MdiParent = MainFrame
         btnchgoutput.Visible = False
         MainFrame.curFormObj = Me
     End Sub
@@ -199,7 +198,7 @@ Public Class d3_dtadd
 
 
     Sub removeSelectData()
-        lstdata.SelectedItems.Item(0).Remove()
+        If lstdata.SelectedIndices(0) <> 0 Then lstdata.SelectedItems.Item(0).Remove()
     End Sub
 
     Sub setoutid21()
@@ -425,13 +424,14 @@ Public Class d3_dtadd
         nq1 = 0
         nq2 = 0
         a(1) = str3
-        ' Keeps the header in a(1) plus up to 9 more lines. Each pass checks the line already held
-        ' for quotes before reading the next one.
+        ' Keeps the header in a(1) plus up to 9 more non-blank lines. Each pass checks the line
+        ' already held for quotes before reading the next one.
         While dtIn.Peek <> -1 And nl2 < 10
             If InStr(a(nl2), Chr(34), CompareMethod.Text) > 0 Then nq1 = 1
             If InStr(a(nl2), Chr(39), CompareMethod.Text) > 0 Then nq2 = 1
             nl2 = nl2 + 1
             a(nl2) = dtIn.ReadLine
+            If Trim(a(nl2)) = "" Then nl2 = nl2 - 1
         End While
         dtIn.Close()
         ' Delimiter is chosen from the header alone: tab before comma before space; none of them
@@ -509,6 +509,7 @@ Public Class d3_dtadd
 
             If nq2 = 1 Then
                 str1 = Chr(39) & "," & Chr(39)
+                nqq = 0
                 nc1 = UBound(Split(Replace(a(1), Chr(39) & ", " & Chr(39), str1), str1))
                 For j = 2 To nl2
                     nc2 = UBound(Split(Replace(a(j), Chr(39) & ", " & Chr(39), str1), str1))
@@ -520,6 +521,7 @@ Public Class d3_dtadd
                 End If
 
                 str1 = Chr(39) & " " & Chr(39)
+                nqq = 0
                 nc1 = UBound(Split(a(1), str1))
                 For j = 2 To nl2
                     nc2 = UBound(Split(a(j), str1))
@@ -537,8 +539,8 @@ Public Class d3_dtadd
         If str1 = "," Then ssdFmt = "CSV"
         If str1 = " " Then ssdFmt = "TXT"
 
-        ' Single quotes count only when the header has exactly two per field, e.g. 'a','b','c' has
-        ' nc1 = 2 and 6 quotes.
+        ' Quotes (single, then double) count only when the header has exactly two per field, e.g.
+        ' 'a','b','c' has nc1 = 2 and 6 quotes.
         If nq2 = 1 Then
             nc1 = UBound(Split(a(1), str1))
             If Len(a(1)) - Len(Replace(a(1), Chr(39), "")) <> 2 * nc1 + 2 Then
@@ -546,7 +548,7 @@ Public Class d3_dtadd
             End If
         End If
 
-        If nq2 = 2 Then
+        If nq1 = 1 Then
             nc1 = UBound(Split(a(1), str1))
             If Len(a(1)) - Len(Replace(a(1), Chr(34), "")) <> 2 * nc1 + 2 Then
                 nq1 = 0
@@ -558,7 +560,7 @@ Public Class d3_dtadd
         If nq1 = 1 And ssdFmt > "" Then
             ssdFmt = ssdFmt & "2"
         End If
-        If nline > 0 Then ssdFmt = ssdFmt & "." & nline
+        If nline > 0 And ssdFmt > "" Then ssdFmt = ssdFmt & "." & nline
 
         ' Only a nonblank ID is checked, case-insensitively, against the header with quotes
         ' removed.

@@ -37,7 +37,6 @@ Public Class d4_mvar2mobs
     End Sub
 
     Private Sub d4_mv2mr_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.MdiParent = MainFrame
         MainFrame.curFormObj = Me
     End Sub
 
@@ -155,7 +154,7 @@ Public Class d4_mvar2mobs
                     lstvars.Items(xi).SubItems(4).Text = "Y"
                     lstvars.Items(xi).SubItems(5).Text = " "
                     lstvars.Items(xi).SubItems(6).Text = " "
-                Else
+                ElseIf thevar.Trim > "" Then
                     tstr = tstr & " " & keepvar(i)
                 End If
             Next i

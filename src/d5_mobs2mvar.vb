@@ -7,7 +7,6 @@ Public Class d5_mobs2mvar
     ''' reach it.
     ''' </summary>
     Private Sub me_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        Me.MdiParent = MainFrame
         MainFrame.curFormObj = Me
     End Sub
 

@@ -18,7 +18,6 @@ Public Class d8_varstat
     End Sub
 
     Private Sub me_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
-        Me.MdiParent = MainFrame
         MainFrame.curFormObj = Me
         ' This is the designed height, used by btnsltnv_Click to collapse the output list.
         sltnvHt = sltnv.Height
@@ -63,12 +62,11 @@ Public Class d8_varstat
                     lsttime.Items.Add(lvit)
                 Next
             End If
-            txtvpref.Text = aa(3)
             cbxtime.Items.Clear()
             ' Checking a radio button raises CheckedChanged, and setoptions then resets the
             ' prefix, combo items, heading and output list to the mode defaults. For that reason
-            ' the saved heading is written after this block, and the output list is rebuilt again
-            ' before the saved checks are restored.
+            ' the saved prefix and heading are written after this block, and the output list is
+            ' rebuilt again before the saved checks are restored.
             If aa(4) = "REG" Then
                 chkreg.Checked = True
             ElseIf aa(4) = "PFL" Then
@@ -79,6 +77,7 @@ Public Class d8_varstat
                 chkpair.Checked = True
             End If
             ' This must follow the mode selection, which would otherwise overwrite it.
+            txtvpref.Text = aa(3)
             cbxtime.Text = aa(5)
             lsttime.Columns(0).Text = aa(5)
             initialnewvar()
@@ -408,9 +407,8 @@ Public Class d8_varstat
         Dim cc() = Split(ss(0), ",")
         For i = 0 To UBound(cc)
             Dim dd() = Split(cc(i), ":")
-            If IsNumeric(dd(0)) Then
-                tmpx = dd(0)
-            End If
+            If Not IsNumeric(dd(0)) Then Continue For
+            tmpx = dd(0)
             If UBound(dd) > 0 AndAlso IsNumeric(dd(1)) Then
                 tmpy = dd(1)
             Else
@@ -500,7 +498,7 @@ Public Class d8_varstat
                 ' Counting distinct values relies on the sort placing equal values next to each
                 ' other; i goes up at each change. Example: "1 1 2 3" gives i = 3.
                 For j = 1 To UBound(tmpss)
-                    If tmpss(j) > tmpss(j - 1) Then
+                    If tmpss(j) <> tmpss(j - 1) Then
                         i = i + 1
                     End If
                 Next
@@ -533,13 +531,13 @@ Public Class d8_varstat
             tmpss = tmpsort
             i = 1
             ' sameObs is the length of the current run of equal values. repeatedObs takes the
-            ' first run's length, and sameRepeat turns False when a later run ending at a change
-            ' differs from it. Example: "1 1 2 2 3 3" gives i = 3 and repeatedObs = 2.
+            ' first run's length, and sameRepeat turns False when a later run, the last one
+            ' included, differs from it. Example: "1 1 2 2 3 3" gives i = 3 and repeatedObs = 2.
             Dim sameObs As Integer = 1
             Dim repeatedObs As Integer = 0
             Dim sameRepeat As Boolean = True
             For j = 1 To UBound(tmpss)
-                If tmpss(j) > tmpss(j - 1) Then
+                If tmpss(j) <> tmpss(j - 1) Then
                     If repeatedObs = 0 Then
                         repeatedObs = sameObs
                     ElseIf repeatedObs <> sameObs Then
@@ -551,6 +549,7 @@ Public Class d8_varstat
                     sameObs = sameObs + 1
                 End If
             Next
+            If repeatedObs <> sameObs Then sameRepeat = False
             If i = 1 Then
                 MsgBox("Must have multiple time/test points!")
                 Return False
@@ -583,11 +582,11 @@ Public Class d8_varstat
             tmpss = tmpsort
             i = 1
             Dim sameObs As Integer = 1
-            ' repeatedObs starts at 10 as a ceiling and keeps the smallest run length seen at a
-            ' value change. Example: "1 1 2 2 2 3 3" gives 2.
+            ' repeatedObs starts at 10 as a ceiling and keeps the smallest run length, the last
+            ' run included. Example: "1 1 2 2 2 3 3" gives 2.
             Dim repeatedObs As Integer = 10
             For j = 1 To UBound(tmpss)
-                If tmpss(j) > tmpss(j - 1) Then
+                If tmpss(j) <> tmpss(j - 1) Then
                     If sameObs < repeatedObs Then repeatedObs = sameObs
                     sameObs = 1
                     i = i + 1
@@ -595,6 +594,7 @@ Public Class d8_varstat
                     sameObs = sameObs + 1
                 End If
             Next
+            If sameObs < repeatedObs Then repeatedObs = sameObs
             If repeatedObs < 2 Then
                 MsgBox("Each group must have >=2 observations!")
                 Return False
@@ -807,7 +807,7 @@ Public Class d8_varstat
         ' i is the number of distinct time or group values, counted as in chkform.
         i = 1
         For j = 1 To UBound(ss)
-            If ss(j) > ss(j - 1) Then
+            If ss(j) <> ss(j - 1) Then
                 i = i + 1
             End If
         Next
