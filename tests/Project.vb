@@ -56,6 +56,13 @@ Friend Module Project
         Return Path.Combine(d, "PROJ1.ini")
     End Function
 
+    'the menu item "U_<name>": the form act2menuItemName opens by name
+    Public Function OpenByMenu(ByVal name As String) As Form
+        Dim before As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
+        F.MainFrame.act2menuItemName("U_" & name)
+        Return Application.OpenForms.Cast(Of Form).First(Function(x) x.Name = name AndAlso Not before.Contains(x))
+    End Function
+
     'Project > Open as the user does it: the .ini named in a1_openproject
     Public Sub OpenProject(ByVal ini As String)
         F.a1_openproject.Show()

@@ -86,19 +86,6 @@ Public Class TextToolsTests
         lst.SelectedIndex = i
     End Sub
 
-    'the menu item "U_<name>"; the runner's AppDomain has no entry assembly, so when ObjectFinder finds
-    'no form the form is made and shown as act2menuItemName's "U" branch does
-    Private Shared Function OpenByMenu(ByVal name As String) As Form
-        Dim before As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
-        F.MainFrame.act2menuItemName("U_" & name)
-        Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Name = name AndAlso Not before.Contains(x))
-        If frm Is Nothing Then
-            frm = CType(GetType(a0).Assembly.CreateInstance("RenvaVex." & name), Form)
-            frm.Show() : frm.Focus()
-        End If
-        Return frm
-    End Function
-
     '--- 21. textTools and textTrim
 
     <Fact>
