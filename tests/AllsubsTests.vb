@@ -1,4 +1,3 @@
-Imports System.IO.Compression
 Imports RenvaVex.allsubs
 
 Public Class AllsubsTests
@@ -26,9 +25,9 @@ Public Class AllsubsTests
                    Dim ini As String = WriteProject()
                    F.a0.osbitstr = "i386" : F.a0.RdefaultVersion = "R343" : F.a0.rememberme = True
                    F.a0.useremail = "ME@EXAMPLE.ORG" : F.a0.userpwd = "pass>word"
-                   F.a0.wkpath = Path.GetDirectoryName(ini) : F.a0.projname = "PROJ1"
+                   F.a0.wkpath = Path.GetDirectoryName(ini) : F.a0.projname = "PROJ1" : F.a0.noldproject = 0
                    F.a1_openproject.writemsd()
-                   F.a0.osbitstr = "" : F.a0.useremail = "" : F.a0.userpwd = "" : F.a0.noldproject = 0
+                   F.a0.osbitstr = "" : F.a0.useremail = "" : F.a0.userpwd = ""
                    Assert.True(chkMsdfile())
                    Assert.Equal({"i386", "R343", "ME@EXAMPLE.ORG", "pass>word"}, {F.a0.osbitstr, F.a0.RdefaultVersion, F.a0.useremail, F.a0.userpwd})
                    Assert.Equal(1, F.a0.noldproject)
@@ -90,26 +89,12 @@ Public Class AllsubsTests
                      File.ReadAllLines(txt))
     End Sub
 
-    'the first sheet of an .xlsx as tab-delimited text
+    'the first sheet of an .xlsx as tab-delimited text: an empty row left out, a short row filled
     <Fact>
     Public Sub Xls2txtWritesTheFirstSheetAsTabDelimitedText()
         Dim d As String = NewHome(), xlsx As String = Path.Combine(d, "a.xlsx"), txt As String = Path.Combine(d, "a.txt")
-        Dim parts As New Dictionary(Of String, String) From {
-            {"[Content_Types].xml", "<?xml version=""1.0""?><Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
-            {"_rels/.rels", "<?xml version=""1.0""?><Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""xl/workbook.xml""/></Relationships>"},
-            {"xl/workbook.xml", "<?xml version=""1.0""?><workbook xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""S1"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
-            {"xl/_rels/workbook.xml.rels", "<?xml version=""1.0""?><Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"},
-            {"xl/worksheets/sheet1.xml", "<?xml version=""1.0""?><worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData>" &
-                "<row r=""1""><c r=""A1"" t=""inlineStr""><is><t>id</t></is></c><c r=""B1"" t=""inlineStr""><is><t>score</t></is></c></row>" &
-                "<row r=""2""><c r=""A2""><v>1</v></c><c r=""B2""><v>2.5</v></c></row>" &
-                "<row r=""4""><c r=""A4""><v>2</v></c></row></sheetData></worksheet>"}}
-        Using z As ZipArchive = ZipFile.Open(xlsx, ZipArchiveMode.Create)
-            For Each p In parts
-                Using w As New StreamWriter(z.CreateEntry(p.Key).Open())
-                    w.Write(p.Value)
-                End Using
-            Next
-        End Using
+        WriteXlsx(xlsx, "<row r=""1""><c r=""A1"" t=""inlineStr""><is><t>id</t></is></c><c r=""B1"" t=""inlineStr""><is><t>score</t></is></c></row>" &
+                  "<row r=""2""><c r=""A2""><v>1</v></c><c r=""B2""><v>2.5</v></c></row><row r=""4""><c r=""A4""><v>2</v></c></row>")
         Assert.True(xls2txt(xlsx, txt))
         Assert.Equal({"id" & vbTab & "score", "1" & vbTab & "2.5", "2" & vbTab}, File.ReadAllLines(txt))
     End Sub

@@ -75,14 +75,6 @@ Public Class DataStepTests
     Private Shared Sub RightClick(ByVal c As Control, Optional ByVal x As Integer = 3, Optional ByVal y As Integer = 3)
         Raise(c, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, x, y, 0))
     End Sub
-    'the context menu the program has just shown: the item with that text is clicked
-    Private Shared Sub Choose(ByVal text As String)
-        Dim l As List(Of WeakReference) = GetType(ToolStripManager).GetField("toolstrips", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim m As ContextMenuStrip = l.Select(Function(w) TryCast(w.Target, ContextMenuStrip)).Last(Function(c) c IsNot Nothing AndAlso c.Visible)
-        Dim it As ToolStripItem = m.Items.Cast(Of ToolStripItem).First(Function(x) x.Text = text)
-        it.PerformClick()
-        m.Close()
-    End Sub
     'the variables dragged from the variable list (its ItemDrag sets dragVarToTable) and dropped on lst
     Private Shared Sub DragVars(ByVal lst As ListView, ByVal ParamArray names() As String)
         For Each it As ListViewItem In F.MainFrame.varvw.Items

@@ -1,3 +1,4 @@
+Imports System.IO.Compression
 Imports System.Text
 
 'The state a sign-in sets, and a small project of the tests' own, for the jobs behind the sign-in.
@@ -62,6 +63,21 @@ Friend Module Project
         F.MainFrame.act2menuItemName("U_" & name)
         Return Application.OpenForms.Cast(Of Form).First(Function(x) x.Name = name AndAlso Not before.Contains(x))
     End Function
+
+    'a minimal .xlsx, its parts in a workbook's order: one sheet of the rows given
+    Public Sub WriteXlsx(ByVal file As String, ByVal rows As String)
+        Dim ns As String = " xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships"""
+        Using a As ZipArchive = ZipFile.Open(file, ZipArchiveMode.Create)
+            For Each p In {({"[Content_Types].xml", "<Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""/>"}),
+                           ({"xl/workbook.xml", "<workbook" & ns & "><sheets><sheet name=""S"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"}),
+                           ({"xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"}),
+                           ({"xl/worksheets/sheet1.xml", "<worksheet" & ns & "><sheetData>" & rows & "</sheetData></worksheet>"})}
+                Using w As New StreamWriter(a.CreateEntry(p(0)).Open())
+                    w.Write(p(1))
+                End Using
+            Next
+        End Using
+    End Sub
 
     'Project > Open as the user does it: the .ini named in a1_openproject
     Public Sub OpenProject(ByVal ini As String)

@@ -247,27 +247,12 @@ Public Class ProjectTests
                End Sub)
     End Sub
 
-    'a minimal .xlsx, its parts in a workbook's order: one sheet with a header row and a data row
-    Private Shared Sub WriteXlsx(ByVal file As String)
-        Dim ns As String = " xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships"""
-        Using a As ZipArchive = ZipFile.Open(file, ZipArchiveMode.Create)
-            For Each p In {({"[Content_Types].xml", "<Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""/>"}),
-                           ({"xl/workbook.xml", "<workbook" & ns & "><sheets><sheet name=""S"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"}),
-                           ({"xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"}),
-                           ({"xl/worksheets/sheet1.xml", "<worksheet" & ns & "><sheetData><row r=""1""><c r=""A1"" t=""inlineStr""><is><t>ID</t></is></c><c r=""B1"" t=""inlineStr""><is><t>SCORE</t></is></c></row><row r=""2""><c r=""A2""><v>1</v></c><c r=""B2""><v>7</v></c></row></sheetData></worksheet>"})}
-                Using w As New StreamWriter(a.CreateEntry(p(0)).Open())
-                    w.Write(p(1))
-                End Using
-            Next
-        End Using
-    End Sub
-
     <Fact>
     Public Sub NewProjectConvertsExcelAndEpiDataFilesToText()
         UI.Run(Sub()
                    SignIn()
                    Dim d As String = Path.GetDirectoryName(WriteProject()), np = F.a1_newproject
-                   WriteXlsx(Path.Combine(d, "scores.xlsx"))
+                   WriteXlsx(Path.Combine(d, "scores.xlsx"), "<row r=""1""><c r=""A1"" t=""inlineStr""><is><t>ID</t></is></c><c r=""B1"" t=""inlineStr""><is><t>SCORE</t></is></c></row><row r=""2""><c r=""A2""><v>1</v></c><c r=""B2""><v>7</v></c></row>")
                    File.WriteAllText(Path.Combine(d, "visits.rec"), "2 1" & vbLf & "ID         1  1  7  1 10  0  3  7 Id" & vbLf & "AGE        1  2  7  1 10  0  2  7 Age" & vbLf & "  142!" & vbLf)
                    F.MainFrame.newproject()
                    np.txtwkpath.Text = d

@@ -53,15 +53,6 @@ Public Class TextToolsTests
                       End Function
     End Sub
 
-    'the item of the context menu the program has just shown
-    Private Shared Sub Choose(ByVal text As String)
-        Dim strips As List(Of WeakReference) = GetType(ToolStripManager).GetField("toolstrips", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        Dim cm As ContextMenuStrip = strips.Select(Function(w) TryCast(w.Target, ContextMenuStrip)).Last(Function(c) c IsNot Nothing AndAlso c.Visible)
-        Dim it As ToolStripItem = cm.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = text)
-        cm.Close()
-        it.PerformClick()
-    End Sub
-
     'a click on a column title, then an item of its menu
     Private Shared Sub ClickColumn(ByVal lv As ListView, ByVal col As Integer, ByVal item As String)
         GetType(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lv, {New ColumnClickEventArgs(col)})

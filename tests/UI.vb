@@ -57,6 +57,15 @@ Public Module UI
         Next
     End Sub
 
+    'the item of the context menu the program has just shown, clicked
+    Public Sub Choose(ByVal text As String)
+        Dim strips As List(Of WeakReference) = GetType(ToolStripManager).GetField("toolstrips", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim cm As ContextMenuStrip = strips.Select(Function(w) TryCast(w.Target, ContextMenuStrip)).Last(Function(c) c IsNot Nothing AndAlso c.Visible)
+        Dim it As ToolStripItem = cm.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = text)
+        cm.Close()
+        it.PerformClick()
+    End Sub
+
     'a new empty data folder for the program (Mono takes ApplicationData from XDG_CONFIG_HOME)
     Public Function NewHome() As String
         Dim d As String = Path.Combine(Path.GetTempPath(), "renvavex-" & Guid.NewGuid().ToString("N"))
