@@ -154,7 +154,7 @@ Partial Public Class MainFrame
         Dim tblform As String = ""         ' table form
         Dim frm
         Dim sitem As String = sss(0).ToUpper.Trim
-        If InStr("USWO", sitem, CompareMethod.Text) = 0 Then Exit Sub
+        If InStr("USWO", sitem, CompareMethod.Text) < 0 Then Exit Sub
         Select Case sitem
             Case "U"
                 ' Each U click moves the title to the next a0.headline entry, wrapping to 0 after

@@ -153,7 +153,7 @@ Partial Public Class MainFrame
 
         On Error Resume Next
         Dim strproj As String = a0.wkpath & "\datastep\" & filename & ".R"
-        all_Rfunction.wrtRDataSteps("datastep", strproj, False, False, False, 0)
+        all_Rfunction.wrtRDataSteps("datastep", strproj, False, False, False, Rversion)
 
         Dim strhtm As String = a0.wb3w & "?p=wrtRdtmg&sr=EN&dd=" & ssid
         strhtm = strhtm & "&idx=" & theTableIdx & "&tbn=" & theDtmgNumber

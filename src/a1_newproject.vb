@@ -92,9 +92,8 @@ Partial Public Class a1_newproject
             txtssdname.Items.Add(filename)
         Next
         '------xls file----------------------
-        thefile = IO.Directory.GetFiles(temp, "*.xls")
-        ' The pattern *.xls also returns .xlsx files, because GetFiles matches a three-letter
-        ' extension as a prefix.
+        thefile = IO.Directory.GetFiles(temp, "*.xls*")
+        ' The pattern *.xls* returns both .xls and .xlsx files, once each.
         For Each filename As String In thefile
             txtssdname.Items.Add(filename)
         Next

@@ -376,7 +376,7 @@ Public Class a1_openproject
         End If
         fss.Close()
         IO.File.SetAttributes(a0.msdFName, IO.FileAttributes.Hidden)
-
+        readmsdProjects()
     End Sub
 
     Public Sub readmsdProjects()

@@ -121,9 +121,9 @@ Public Class d5_mobs2mvar
         strtdparamX(3) = "suffix" : strtdvsetX(3) = cbxnewname.SelectedIndex
         strtdparamX(4) = "keep" : strtdvsetX(4) = mappingList
         strtdparamX(5) = "keepvst" : strtdvsetX(5) = "" : vtmp = Split(cbxkeep.Text, "=")
-        ' With exactly one "=" in the text, only the part after it is stored, so "visit=2" stores
-        ' "2". With no "=", the whole text is stored.
-        If UBound(vtmp) = 1 Then strtdvsetX(5) = vtmp(1) Else strtdvsetX(5) = vtmp(0)
+        ' With exactly one "=" in the text, only the part after it is stored, trimmed, so "visit = 2"
+        ' stores "2". With no "=", the whole text is stored.
+        If UBound(vtmp) = 1 Then strtdvsetX(5) = Trim(vtmp(1)) Else strtdvsetX(5) = vtmp(0)
         strtdparamX(6) = "outdata" : strtdvsetX(6) = outdd
 
         ' The position of each value must match the indexes that loadform reads back. Reordering

@@ -30,7 +30,7 @@ Public Class viewdatadist
             If Trim(a0.vtxt(i)) > "" And a0.bgn(i) > 0 And a0.edn(i) >= a0.bgn(i) Then
                 vrow(i) = Items.Count + 1
                 For k = a0.bgn(i) To a0.edn(i)
-                    Items.Add(Replace(a0.vt(k) & "", vbTab, " "))
+                    Items.Add(Replace(a0.vt(k) & "", vbTab, " ") & "")
                 Next
                 vend(i) = Items.Count
             End If

@@ -302,8 +302,8 @@ Public Class DataStepTests
                    Dim urls As List(Of String) = Requests(F.MainFrame.wbd, Sub() d5.btnOK.PerformClick())
                    Assert.Equal(Rec("44", "data_tp", "44", "d5_mobs2mvar"), F.a0.strtdtitle(1))
                    Assert.Equal(Rec("id", "var", "visit", "suffix", "keep", "keepvst", "outdata"), F.a0.strtdparm(1))
-                   Assert.Equal(Rec("ID", "AGE", "SEX", "0", "", " 1", "data_tp"), F.a0.strtdvset(1))
-                   Assert.Equal("ID$AGE$SEX$0$$ 1$data_tp", Query(urls.Single, "pm"))
+                   Assert.Equal(Rec("ID", "AGE", "SEX", "0", "", "1", "data_tp"), F.a0.strtdvset(1))
+                   Assert.Equal("ID$AGE$SEX$0$$1$data_tp", Query(urls.Single, "pm"))
                End Sub)
     End Sub
 #End Region

@@ -88,23 +88,32 @@ Public Class ProjectTests
         UI.Run(Sub()
                    SignIn()
                    Dim ini As String = FullProject(), d As String = Path.GetDirectoryName(ini), mf = F.MainFrame
+                   'as R writes it: more rows than the list lays out at first, a blank line ending each frequency block
+                   File.AppendAllText(Path.Combine(d, "data.dst"), String.Concat(Enumerable.Repeat("  Value  N" & vbLf & "  41  2" & vbLf & vbLf, 4)))
                    OpenProject(ini)
                    Assert.Equal("PROJ1", mf.trvw.Nodes(0).Text)
                    Assert.Equal("Table 1", mf.trvw.Nodes(2).Text)
                    Assert.Equal({"t1.R", "t1.htm"}, mf.trvw.Nodes(2).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
                    Assert.Equal("step1", mf.trvw.Nodes(1).Nodes(2).Text)
                    Assert.Equal(3, mf.varvw.Items.Count)
-                   Assert.Equal(10, mf.dstvw.Items.Count)
+                   Assert.Equal(22, mf.dstvw.Items.Count)
+                   'a variable chosen in the list scrolls the drawn distribution list to its block
+                   mf.varvw.Items(2).Selected = True
+                   Assert.Equal({"AGE  Age in years"}, mf.dstvw.SelectedItems.Cast(Of ListViewItem).Select(Function(i) i.Text))
                    Assert.Equal({"PROJ1", "A test project", d, "data", "4", "3"}, {mf.txtprojname.Text, mf.txtprojdesp.Text, mf.txtwkpath.Text, mf.txtssdname.Text, mf.txtnobs.Text, mf.txtnvar.Text})
                    Assert.False(F.a1_openproject.Visible)
 
-                   'the save writes the recent projects into the settings file; the next start reads them
+                   'each save writes the recent projects into the settings file and lists them; the next start reads them
                    mf.project_save.PerformClick()
+                   Dim d2 As String = Path.GetDirectoryName(WriteProject())
+                   OpenProject(d2 & "\PROJ1.ini")
+                   mf.project_save.PerformClick()
+                   mf.project_open.PerformClick()
+                   Assert.Equal({d2 & "\PROJ1.ini", d & "\PROJ1.ini"}, F.a1_openproject.lstrecentprojects.Items.Cast(Of String).Take(2))
+                   F.a1_openproject.Close()
                    F.a0.noldproject = 0
                    Global.RenvaVex.allsubs.chkMsdfile()
-                   mf.project_open.PerformClick()
-                   Assert.Equal(d & "\PROJ1.ini", F.a1_openproject.lstrecentprojects.Items(0))
-                   F.a1_openproject.Close()
+                   Assert.Equal({d2 & "\PROJ1.ini", d & "\PROJ1.ini"}, F.a0.oldproject.Skip(1).Take(2))
                End Sub)
     End Sub
 
@@ -302,6 +311,8 @@ Public Class ProjectTests
         UI.Run(Sub()
                    SignIn()
                    Dim ini As String = FullProject(), d As String = Path.GetDirectoryName(ini), mf = F.MainFrame
+                   'as R writes it: more rows than the list lays out at first, a blank line ending each frequency block
+                   File.AppendAllText(Path.Combine(d, "data.dst"), String.Concat(Enumerable.Repeat("  Value  N" & vbLf & "  41  2" & vbLf & vbLf, 4)))
                    OpenProject(ini)
                    Directory.CreateDirectory(Path.Combine(d, "old1"))
                    File.WriteAllText(Path.Combine(d, "datastep", "junk.txt"), "")

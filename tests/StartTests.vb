@@ -95,7 +95,7 @@ Public Class StartTests
                End Sub)
     End Sub
 
-    'the update dialog offers the server's newer version; Yes is off when this one is up to date
+    'the update dialog offers the server's newer version; Yes is off for a build of this version's own date
     <Fact>
     Public Sub UpdateDialogTellsWhetherANewVersionIsOut()
         UI.Run(Sub()
@@ -110,7 +110,7 @@ Public Class StartTests
                                  End Function
                    F.a0.empowerDate = "2099-01-01"
                    F.MainFrame.act2menuItemName("S_a0_updateEmpower")
-                   F.a0.empowerDate = F.a0.myVerDate
+                   F.a0.empowerDate = "2026-08-01"
                    F.MainFrame.act2menuItemName("S_a0_updateEmpower")
                    Assert.Equal(2, shown.Count)
                    Assert.StartsWith("New version (built on 2099-01-01) available!", shown(0))
