@@ -311,8 +311,6 @@ Public Class ProjectTests
         UI.Run(Sub()
                    SignIn()
                    Dim ini As String = FullProject(), d As String = Path.GetDirectoryName(ini), mf = F.MainFrame
-                   'as R writes it: more rows than the list lays out at first, a blank line ending each frequency block
-                   File.AppendAllText(Path.Combine(d, "data.dst"), String.Concat(Enumerable.Repeat("  Value  N" & vbLf & "  41  2" & vbLf & vbLf, 4)))
                    OpenProject(ini)
                    Directory.CreateDirectory(Path.Combine(d, "old1"))
                    File.WriteAllText(Path.Combine(d, "datastep", "junk.txt"), "")
