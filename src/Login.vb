@@ -67,7 +67,7 @@ Public Class Login
 
             Dim c As String = txtCode.Text.ToString.Trim
             If c = "" Or c = "0000" Then MsgBox("Please check email, enter confirmation CODE！") : Exit Sub
-            If c <> confirmCode Then MsgBox("Incorrect confirmation CODE!") : Exit Sub
+            If c <> CStr(confirmCode) Then MsgBox("Incorrect confirmation CODE!") : Exit Sub
             If txtPWD2.Text.ToString.Trim <> tpassword Then MsgBox("Password not match！") : Exit Sub
 
             If chkRegis.Checked Then act = 1
@@ -144,7 +144,7 @@ Public Class Login
 
     Private Sub txtCode_TextChanged(sender As Object, e As EventArgs) Handles txtCode.LostFocus
         Dim c As String = txtCode.Text.ToString.Trim
-        If c <> "" Then If c <> confirmCode Then MsgBox("Incorrect confirmation CODE！") : txtCode.Text = ""
+        If c <> "" Then If c <> CStr(confirmCode) Then MsgBox("Incorrect confirmation CODE！") : txtCode.Text = ""
     End Sub
     Private Sub wbChkemail_DocumentCompleted(sender As Object, e As WebBrowserDocumentCompletedEventArgs) Handles wbChkemail.DocumentCompleted
         Dim c As String
