@@ -171,7 +171,7 @@ Partial Public Class MainFrame
         'menuVariable
         '
         Me.menuVariable.Name = "menuVariable"
-        Me.menuVariable.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.V), System.Windows.Forms.Keys)
+        Me.menuVariable.ShortcutKeys = System.Windows.Forms.Keys.None
         Me.menuVariable.Size = New System.Drawing.Size(75, 24)
         Me.menuVariable.Text = "&Variable"
         '
