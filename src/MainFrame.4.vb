@@ -12,7 +12,7 @@ Partial Public Class MainFrame
 
     ''' <summary>
     ''' Each direct subfolder of sDir is checked for EXCEL.EXE, and a folder without one is searched
-    ''' recursively. A match stores the full path in excelExe and ends the loop at that level.
+    ''' recursively. The first match stores the full path in excelExe and ends the search.
     ''' </summary>
     Public Sub getExcelEXE(sDir As String)
         ' find first excel file
@@ -20,6 +20,7 @@ Partial Public Class MainFrame
         Dim f2 As String
         Dim found As Boolean
         found = False
+        Dim startExe As String = excelExe
         ' A missing directory leaves excelExe unchanged.
         If IO.Directory.Exists(sDir) Then
             Dim di() As String = IO.Directory.GetDirectories(sDir)
@@ -31,6 +32,7 @@ Partial Public Class MainFrame
                     Exit Sub
                 Next
                 If Not found Then getExcelEXE(f)
+                If excelExe <> startExe Then Exit Sub
             Next
         End If
     End Sub
@@ -59,7 +61,7 @@ Partial Public Class MainFrame
         Me.Height = CInt(Screen.PrimaryScreen.WorkingArea.Height * 0.9)         'set it to 90% of screen size
         ' For example, a 1100-pixel-wide working area gives 990 at 90%, which is raised to 1050. A
         ' 1200-pixel area gives 1080, which is kept.
-        If Me.Width < 1080 And Screen.PrimaryScreen.WorkingArea.Width >= 1050 Then Me.Width = 1050
+        If Me.Width < 1050 And Screen.PrimaryScreen.WorkingArea.Width >= 1050 Then Me.Width = 1050
         If Me.Height < 750 And Screen.PrimaryScreen.WorkingArea.Height >= 750 Then Me.Height = 750
 
         openBlank = False
