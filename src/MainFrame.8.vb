@@ -31,8 +31,8 @@ Partial Public Class MainFrame
         writeto.Close()
 
         ' write menu.var
-        menuallstr = "var projName=" & Chr(34) & a0.projname & Chr(34) & ";"
-        menuallstr = menuallstr & vbNewLine & "var projDesp = " & Chr(34) & a0.projdesp & Chr(34) & ";"
+        menuallstr = "var projName=" & Chr(34) & jsStr(a0.projname) & Chr(34) & ";"
+        menuallstr = menuallstr & vbNewLine & "var projDesp = " & Chr(34) & jsStr(a0.projdesp) & Chr(34) & ";"
         menuallstr = menuallstr & vbNewLine & "var menu=" & "[[" & Chr(34) & "Data" & Chr(34) & "," & Chr(34) & a0.projname & "_variables.xls" & Chr(34)
         createDataDstHTM()
         fname = a0.wkpath & "\" & a0.projname & "_datadst.htm"
@@ -109,8 +109,8 @@ Partial Public Class MainFrame
                 For Each fname In Directory.GetFiles(dirstr0)
                     fhtmlname = fname2fname(fname)
                     Dim mext As Object
-                    mext = fname2extension(fname)
-                    If InStr(1, ".htm.txt.R.xls.lst.png.", mext, CompareMethod.Text) > 0 Then
+                    mext = "." & fname2extension(fname) & "."
+                    If InStr(1, ".html.htm.txt.R.xls.lst.png.", mext, CompareMethod.Text) > 0 Then
                         If menuhtmlfile = "" Then
                             menuhtmlfile = fhtmlname
                         ElseIf mext = ".html." Or mext = ".htm." Then
@@ -332,6 +332,7 @@ Partial Public Class MainFrame
         Dim picX, picY As Integer
         picX = abitmap.Width
         picY = abitmap.Height
+        abitmap.Dispose()
         Dim wbwidth As Double = Math.Max(Math.Floor(wb.Width * 0.9), picX)
         Dim wbheight As Double = Math.Max(Math.Floor(wb.Height * 0.9), picY)
         Dim nhtml As String
@@ -428,6 +429,11 @@ Partial Public Class MainFrame
             End If
         End If
     End Sub
+
+    Private Function jsStr(ByVal s As String) As String
+        If s Is Nothing Then Return ""
+        Return s.Replace("\", "\\").Replace(Chr(34), "\" & Chr(34)).Replace(vbCr, "\r").Replace(vbLf, "\n")
+    End Function
 
     Private Function isInsideFolder(ByVal basePath As String, ByVal targetPath As String) As Boolean
         Try
