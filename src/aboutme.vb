@@ -62,22 +62,20 @@ Public Class aboutme
     End Sub
 
     Private Sub txtRver_SelectedIndexChanged(sender As Object, e As EventArgs) Handles txtRver.SelectedIndexChanged
-        ' This checks against the saved bitness, not the bitness box.
-        Dim rb As String = a0.msdpath + "\R" + Trim(txtRver.Text.Replace(".", "")) + "\bin\" + a0.osbitstr
+        ' This checks against the bitness box; the choice is only kept when OK is pressed.
+        Dim rb As String = a0.msdpath + "\R" + Trim(txtRver.Text.Replace(".", "")) + "\bin\" + Trim(txtosbit.Text)
         If Not IO.Directory.Exists(rb) Then
             MsgBox(rb + " not exist, must re-install R")
             Exit Sub
         End If
-        a0.RdefaultVersion = "R" + Trim(txtRver.Text.Replace(".", ""))
     End Sub
 
     Private Sub txtosbit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles txtosbit.SelectedIndexChanged
-        Dim rb As String = a0.msdpath + "\" + a0.RdefaultVersion + "\bin\" + Trim(txtosbit.Text)
+        Dim rb As String = a0.msdpath + "\R" + Trim(txtRver.Text.Replace(".", "")) + "\bin\" + Trim(txtosbit.Text)
 
         If Not IO.Directory.Exists(rb) Then
             MsgBox(rb + " not exist, must re-install R")
             Exit Sub
         End If
-        a0.osbitstr = Trim(txtosbit.Text)
     End Sub
 End Class
