@@ -163,8 +163,8 @@ Public Class d5_mobs2mvar
             ' per tab-separated value. For example, "1<tab>2<tab>3" gives "visit = 1", "visit = 2"
             ' and "visit = 3".
             unique = Split(Split(a0.vtxt(CInt(vid)), Chr(0))(2), Chr(9))
-            ' When there is a single value, the combobox keeps its previous items and text.
-            If (UBound(unique) <> 0) Then
+            ' When there are no values, the combobox keeps its previous items and text.
+            If (UBound(unique) > 0 Or Trim(unique(0)) <> "") Then
                 uvarname = lstadj1.Items(0).SubItems(1).Text.Trim()
                 Dim dy As Integer
                 cbxkeep.Items.Clear()
