@@ -233,7 +233,7 @@ Partial Public Class MainFrame
         End If
         Dim psi As New ProcessStartInfo
         psi.FileName = zipfname
-        psi.Arguments = " -r " & a0.wkpath & "/" & a0.projname & "_website.zip ."
+        psi.Arguments = " -r """ & a0.wkpath & "/" & a0.projname & "_website.zip"" ."
         ' Running zip from inside the website folder keeps the archive's paths relative to that
         ' folder.
         psi.WorkingDirectory = a0.wkpath & "\" & a0.projname & "_website"

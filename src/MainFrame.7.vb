@@ -290,7 +290,7 @@ Partial Public Class MainFrame
                     Dim Response As Object
                     Response = MsgBox("Open with Excel?", vbYesNo)
                     If Response = vbYes Then    ' User chose YES.
-                        Process.Start(excelExe, fName)
+                        Process.Start(excelExe, """" & fName & """")
                         Exit Sub
                     End If
                 End If

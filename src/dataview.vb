@@ -105,6 +105,7 @@ L0:
         Dim firstshownum As Integer = curNum + 1
         If allshow = False Then
             curNum = Math.Min(curNum + 1000, maxNum)
+            If curNum = maxNum Then showAll = True
         Else
             curNum = maxNum
             showAll = True
@@ -277,15 +278,15 @@ L0:
             colnum = seqColNum(col)
             outLine = outLine & vbTab & lstdata.Columns(colnum).Text
         Next
-        On Error Resume Next
+        On Error GoTo L1
         Dim sw As New StreamWriter(fname, False, System.Text.Encoding.GetEncoding(rencode))
         sw.WriteLine(outLine)
         For line As Integer = 0 To maxrow
             colnum = seqColNum(0)
-            outLine = lstdata.Items(line).SubItems(colnum).Text
+            outLine = cellText(lstdata.Items(line), colnum)
             For col As Integer = 1 To UBound(seqColNum)
                 colnum = seqColNum(col)
-                outLine = outLine & vbTab & lstdata.Items(line).SubItems(colnum).Text
+                outLine = outLine & vbTab & cellText(lstdata.Items(line), colnum)
             Next
             sw.WriteLine(outLine)
             ' The title shows progress every 100 rows.
@@ -294,11 +295,19 @@ L0:
         sw.Close()
         Me.Text = "Write to " & fname & " #" & maxrow
         MsgBox("Write to " & fname & ", done!")
+        Exit Sub
+L1:
+        MsgBox("Write to " & fname & " failed: " & Err.Description)
+        If Not sw Is Nothing Then sw.Close()
     End Sub
+    Private Function cellText(ByVal itm As ListViewItem, ByVal col As Integer) As String
+        If col < itm.SubItems.Count Then Return itm.SubItems(col).Text
+        Return ""
+    End Function
     Private Sub openwexcel()
         On Error Resume Next
         If MainFrame.excelExe > "" Then
-            Process.Start(MainFrame.excelExe, curFile)
+            Process.Start(MainFrame.excelExe, """" & curFile & """")
         Else
             Process.Start(curFile)
         End If

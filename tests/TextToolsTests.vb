@@ -426,6 +426,18 @@ Public Class TextToolsTests
                    Assert.Equal(T("pid|score", "2|77", "1|85", "3|90"), File.ReadAllLines(Path.Combine(d, "out.xls")))
                    Assert.Contains("Write to " & Path.Combine(d, "out.xls") & ", done!", UI.Messages)
                    dv.Close()
+                   'lines loaded in batches can be saved too, a short row with empty cells; a file that cannot be made is reported
+                   F.dataview = Nothing
+                   F.MainFrame.ShowOutputFile(Write(d, "long.xls", "id" & vbTab & "score" & vbLf & String.Join(vbLf, Enumerable.Range(1, 1000).Select(Function(i) i & vbTab & "85")) & vbLf & "1001" & vbLf))
+                   dv = F.dataview
+                   dv.showmorelines(False)
+                   Reply(Path.Combine(d, "long.out"))
+                   RightClick(dv.lstdata, "Save to .xls file")
+                   Assert.Equal(T("1000|85", "1001|"), File.ReadAllLines(Path.Combine(d, "long.out")).Skip(1000))
+                   Reply(Path.Combine(d, "no", "long.out"))
+                   RightClick(dv.lstdata, "Save to .xls file")
+                   Assert.Contains(UI.Messages, Function(m) m.StartsWith("Write to " & Path.Combine(d, "no", "long.out") & " failed"))
+                   dv.Close()
                End Sub)
     End Sub
 
