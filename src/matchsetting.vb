@@ -17,8 +17,6 @@ Public Class matchsetting
 #End Region
 
     Private Sub matchsetting_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        chkdup1.Checked = True
-        chkdup2.Checked = False
         Dim t As String
         ' The sample lines up only in a monospaced font, which is why txtdupid uses Courier New.
         t = "Eg.  File I:  line   ID      File II:  line   ID" & vbNewLine
@@ -27,6 +25,8 @@ Public Class matchsetting
         t = t & "                                       13     ID01"
         txt1 = t & vbNewLine & "File I line 1 will match with File II line 11; line 2 will match with line 12; output 2 lines"
         txt2 = t & vbNewLine & "File I line 1 will match with File II line 11, and then line 2 with line 11, output 2 lines"
+        chkdup1.Checked = True
+        chkdup2.Checked = False
     End Sub
 
     ''' <summary>
