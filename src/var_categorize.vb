@@ -266,7 +266,7 @@ Public Class var_categorize
         pvalue = CDbl(txtpctl.Text.Trim) / 100
         ' The direction is the list position in cbxpctl: 0 ">=", 1 ">", 2 "<=", 3 "<".
         direction = cbxpctl.SelectedIndex
-        stmtline1 = nvname & "<- groupvarbypctl(" + ovname + "," + apply2ref + "," + CStr(pvalue) + "," + CStr(direction) + ")"
+        stmtline1 = nvname & "<- groupvarbypctl(" + ovname + "," + apply2ref + "," + Convert.ToString(pvalue, Globalization.CultureInfo.InvariantCulture) + "," + CStr(direction) + ")"
         rs = nvname & Chr(0) & "2" & Chr(0) & "0" & vbTab & "1"
         rs = rs + Chr(0) & stmtline1
         rs = rs + Chr(0) + ovlbl & " dichotomized" & Chr(0)

@@ -19,10 +19,11 @@ Public Class var_edit
 
 
         Dim xx() As String
-        ' a0.vvidx holds space-separated indexes into a0.vtxt; the arrays below hold indexes 0 to
-        ' 50, so at most 51 variables fit.
+        ' a0.vvidx holds space-separated indexes into a0.vtxt; the arrays below are resized to
+        ' hold every selected variable.
         xx = Split(a0.vvidx)
         ntmpv = UBound(xx) + 1
+        ReDim vnm(UBound(xx)), vlbl(UBound(xx)), vid(UBound(xx))
         For i As Integer = 0 To UBound(xx)
             Dim vvs() As String
             ' Each a0.vtxt entry is ChrW(0)-separated: field 0 is the name, field 4 the label.
@@ -304,7 +305,7 @@ Public Class var_edit
 
                     ' Mean and SD are taken once, after the replacements above, so both SD cutoffs
                     ' use the same values.
-                    xstr = xstr + ";tmp.mean<-mean(" + nname + ",na.rm=TRUE); tmp.sd<-sd(" + nname + ",na.rm=TRUE);"
+                    xstr = xstr + ";tmp.mean<-mean(" + nname + ",na.rm=TRUE); tmp.sd<-sd(" + nname + ",na.rm=TRUE)"
                 End If
 
                 If chknsd1.Checked = True Then
@@ -338,7 +339,7 @@ Public Class var_edit
 
                     ' The percent is turned into a probability, e.g. 1 gives 0.01 and 99 gives
                     ' 0.99.
-                    vpct1 = CDbl(vpct1) / 100
+                    vpct1 = (CDbl(vpct1) / 100).ToString(System.Globalization.CultureInfo.InvariantCulture)
                     xstr = xstr + ";tmp.pctlow<-" + "quantile(" + nname + ",probs=" + vpct1 + ",type=8,na.rm=TRUE)"
                     xstr = xstr + ";" + nname + "[(" + nname + "<tmp.pctlow & !is.na(" + nname + "))]<-NA"
 
@@ -351,7 +352,7 @@ Public Class var_edit
                         txtnpct2.Text = "99"
                     End If
 
-                    vpct2 = CDbl(vpct2) / 100
+                    vpct2 = (CDbl(vpct2) / 100).ToString(System.Globalization.CultureInfo.InvariantCulture)
                     ' This quantile is taken after the lower cut has already set values to NA, so
                     ' it reflects the remaining data.
                     xstr = xstr + ";tmp.pctupp<-" + "quantile(" + nname + ",probs=" + vpct2 + ",type=8,na.rm=TRUE)"

@@ -255,7 +255,7 @@ Public Class VariableTests
                    Dim ed As var_edit = OpenByMenu("var_edit")
                    ed.chkoutlier.Checked = True 'alone it takes both SD rules
                    ed.btnsave.PerformClick()
-                   Assert.Equal("AGE.NEW|0||AGE.NEW<- AGE;tmp.mean<-mean(AGE.NEW,na.rm=TRUE); tmp.sd<-sd(AGE.NEW,na.rm=TRUE);;AGE.NEW[(AGE.NEW<tmp.mean-3*tmp.sd & !is.na(AGE.NEW))]<-NA;AGE.NEW[(AGE.NEW>tmp.mean+3*tmp.sd & !is.na(AGE.NEW))]<-NA|Age in years|", Rec(4))
+                   Assert.Equal("AGE.NEW|0||AGE.NEW<- AGE;tmp.mean<-mean(AGE.NEW,na.rm=TRUE); tmp.sd<-sd(AGE.NEW,na.rm=TRUE);AGE.NEW[(AGE.NEW<tmp.mean-3*tmp.sd & !is.na(AGE.NEW))]<-NA;AGE.NEW[(AGE.NEW>tmp.mean+3*tmp.sd & !is.na(AGE.NEW))]<-NA|Age in years|", Rec(4))
 
                    Highlight("AGE")
                    Dim ft As var_ftransform = OpenByMenu("var_ftransform")
