@@ -363,9 +363,10 @@ Public Class view_inputlabel
     ''' list columns and appends to the history.
     ''' </summary>
     Public Sub saveinput()
-        ' An empty label saves nothing. In code mode curcodeidx does not advance, so the same code
-        ' is shown again.
+        ' An empty label or a blank stored record saves nothing. In code mode curcodeidx does not
+        ' advance, so the same code is shown again.
         If txtinput.Text.Trim = "" Then Exit Sub
+        If a0.vtxt(CInt(varid)).Trim = "" Then Exit Sub
         Dim tmp As String
         tmp = Space(80)
         If entMode = 0 Then
@@ -438,9 +439,9 @@ Public Class view_inputlabel
                         If tmpm(m) > 0 Then
                             ' Each label runs from its own "code=" to the next pair's start, or to
                             ' the end. Example: "0=No 1=Yes" gives starts 1 and 6, so code 0 reads
-                            ' characters 1..5 minus "0=", giving "No " with its trailing space.
+                            ' characters 1..5 minus "0=", giving "No " trimmed to "No".
                             ' Code 1 gets "Yes".
-                            vb(m) = Mid(Mid(sltcode, tmpm(m), tmpn - tmpm(m)), Len(vc(m)) + 2)
+                            vb(m) = Trim(Mid(Mid(sltcode, tmpm(m), tmpn - tmpm(m)), Len(vc(m)) + 2))
                         Else
                             ' A code that is absent from the typed coding keeps the code itself as
                             ' its label.

@@ -100,13 +100,13 @@ Public Class VariableTests
                    frm.txtinput.Text = "Sex of subject"
                    frm.rbn1.Checked = True
                    frm.cmdnext.PerformClick()
-                   Assert.Equal("SEX|2|1\t2|numeric|Sex of subject|Male \tFemale", Rec(2))
+                   Assert.Equal("SEX|2|1\t2|numeric|Sex of subject|Male\tFemale", Rec(2))
                    Assert.Equal("Sex of subject", Vw.Items(1).SubItems(3).Text)
                    Assert.Equal("ID SEX 1 2 AGE", Names())
                    Assert.Equal("Female", Vw.Items(3).SubItems(3).Text)
                    Assert.Equal("Enter label for: AGE", frm.lblenter.Text)
                    frm.Close()
-                   Assert.Equal("SEX|2|1\t2|numeric|Sex of subject|Male \tFemale", SavedLine(ini, "SEX"))
+                   Assert.Equal("SEX|2|1\t2|numeric|Sex of subject|Male\tFemale", SavedLine(ini, "SEX"))
                End Sub)
     End Sub
 
