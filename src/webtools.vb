@@ -121,7 +121,8 @@ Public Class webtools
             If bfClick = 1 Then
                 bfClick = 0 : Exit Sub
             End If
-            Dim iw As Integer = wrtRcode()
+            Dim iw As Integer = -1
+            iw = wrtRcode()
             If iw = 0 Then
                 runRcode()
                 bfClick = 0
@@ -157,7 +158,7 @@ Public Class webtools
             Dim readstr As String = ""
             While sr1.Peek <> -1
                 readstr = sr1.ReadLine()
-                restr = restr & "</br>" & readstr
+                restr = restr & "</br>" & System.Net.WebUtility.HtmlEncode(readstr)
             End While
             sr1.Close()
 
