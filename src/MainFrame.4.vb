@@ -228,7 +228,7 @@ Partial Public Class MainFrame
         a0.wblogin.Navigate(logoutURL)
         ' @@
     End Sub
-    Private Sub trvw_Select(sender As Object, e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles trvw.NodeMouseDoubleClick
+    Private Sub trvw_dClick(sender As Object, e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles trvw.NodeMouseDoubleClick
         ' A double-click reloads a top-level node only while the text view is showing.
         If txtview.Visible And e.Node.Parent Is Nothing Then
             trvwSelect(e.Node)

@@ -58,7 +58,7 @@ Partial Public Class a1_newproject
     ''' Runs on LostFocus, so the name is normalised once on leaving the box; the caret is then put
     ''' at the end.
     ''' </summary>
-    Private Sub txtprojname_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtprojname.LostFocus
+    Private Sub txtprojname_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtprojname.LostFocus
         txtprojname.Text = str2ssdname(txtprojname.Text.Trim, "P")
         txtprojname.Select(txtprojname.Text.Length, 0)
     End Sub
@@ -515,7 +515,7 @@ Partial Public Class a1_newproject
         Call showHelp(Me.Name.ToString.Trim)
     End Sub
 
-    Private Sub txtprojdesp_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtprojdesp.LostFocus
+    Private Sub txtprojdesp_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtprojdesp.LostFocus
         removeCRLF(txtprojdesp)
     End Sub
 

@@ -43,7 +43,7 @@ Public Class aboutme
         MsgBox(a0.wb3w)
     End Sub
 
-    Private Sub txtRinstall_Click(sender As Object, e As EventArgs) Handles txtRinstall.DoubleClick
+    Private Sub txtRinstall_dClick(sender As Object, e As EventArgs) Handles txtRinstall.DoubleClick
         Dim ans = MsgBox("Do you want to re-install R?", MsgBoxStyle.YesNo, "Re-install R")
         If ans = MsgBoxResult.Yes Then
             a0.RdefaultVersion = "R" + Trim(txtRver.Text.Replace(".", ""))

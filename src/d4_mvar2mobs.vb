@@ -36,7 +36,7 @@ Public Class d4_mvar2mobs
 
     End Sub
 
-    Private Sub d4_mv2mr_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub d4_mvar2mobs_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MainFrame.curFormObj = Me
     End Sub
 

@@ -889,24 +889,24 @@ Public Class d8_varstat
 
     End Sub
 
-    Private Sub cbxtime_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cbxtime.TextChanged
+    Private Sub cbxtime_TextChanged(sender As System.Object, e As System.EventArgs) Handles cbxtime.TextChanged
         On Error Resume Next
         lsttime.Columns(0).Text = cbxtime.Text
     End Sub
 
-    Private Sub chkreg_CheckedChanged_1(sender As Object, e As EventArgs) Handles chkreg.CheckedChanged
+    Private Sub chkreg_CheckedChanged(sender As Object, e As EventArgs) Handles chkreg.CheckedChanged
         setoptions()
     End Sub
 
-    Private Sub chkprofile_CheckedChanged_1(sender As Object, e As EventArgs) Handles chkprofile.CheckedChanged
+    Private Sub chkprofile_CheckedChanged(sender As Object, e As EventArgs) Handles chkprofile.CheckedChanged
         setoptions()
     End Sub
 
-    Private Sub chkanova_CheckedChanged_1(sender As Object, e As EventArgs) Handles chkanova.CheckedChanged
+    Private Sub chkanova_CheckedChanged(sender As Object, e As EventArgs) Handles chkanova.CheckedChanged
         setoptions()
     End Sub
 
-    Private Sub chkpair_CheckedChanged_1(sender As Object, e As EventArgs) Handles chkpair.CheckedChanged
+    Private Sub chkpair_CheckedChanged(sender As Object, e As EventArgs) Handles chkpair.CheckedChanged
         setoptions()
     End Sub
 End Class

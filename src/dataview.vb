@@ -122,7 +122,7 @@ L0:
     Private Sub ToolStripStatusLabel2_Click(sender As Object, e As EventArgs)
         showmorelines(False)
     End Sub
-    Private Sub me_mousewheel(sender As Object, e As MouseEventArgs) Handles lstdata.MouseWheel
+    Private Sub lstdata_mousewheel(sender As Object, e As MouseEventArgs) Handles lstdata.MouseWheel
         On Error Resume Next
         ' Loads the next batch once the top visible row comes within 200 of the last loaded line.
         If lstdata.TopItem.Index > curNum - 200 Then showmorelines(False)

@@ -399,7 +399,7 @@ Public Class dlm2Data
         Call enableSave()
     End Sub
 
-    Private Sub btnRun_Click(sender As Object, e As EventArgs) Handles menuSave.Click
+    Private Sub menuSave_Click(sender As Object, e As EventArgs) Handles menuSave.Click
         ' Writes a file when rows exist and the text was pasted or changed; otherwise closes and
         ' hands off. enableSave and the File menu use the same condition.
         If lvw.Items.Count > 0 And (txtfname = "" Or rowChanged Or fldChange) Then
@@ -793,7 +793,7 @@ Public Class dlm2Data
         menuPaste.Enabled = False : menuSave2.Enabled = False
         ' Pasting is allowed only while no file is loaded.
         If txtfname = "" Then menuPaste.Enabled = True
-        ' Same condition as btnRun_Click uses to write a file.
+        ' Same condition as menuSave_Click uses to write a file.
         If lvw.Items.Count > 0 And (txtfname = "" Or rowChanged Or fldChange) Then
             menuSave2.Enabled = True
             menuSave2.Text = "Save to: " & outxlsname

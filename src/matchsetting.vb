@@ -40,7 +40,7 @@ Public Class matchsetting
         End If
     End Sub
 
-    Private Sub chkdup3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkdup2.CheckedChanged
+    Private Sub chkdup2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkdup2.CheckedChanged
         If chkdup2.Checked Then
             chkdup1.Checked = False
             txtdupid.Text = txt2

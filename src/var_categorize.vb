@@ -523,11 +523,11 @@ Public Class var_categorize
         If e.Button = Windows.Forms.MouseButtons.Right Then sltcondition(txtrefpopulation)
     End Sub
 
-    Private Sub txtrefpopulatiom_dClick(sender As Object, e As EventArgs) Handles txtrefpopulation.DoubleClick
+    Private Sub txtrefpopulation_dClick(sender As Object, e As EventArgs) Handles txtrefpopulation.DoubleClick
         sltcondition(txtrefpopulation)
     End Sub
 
-    Private Sub lblrefcond_Click(sender As Object, e As EventArgs) Handles lblrefcond.DoubleClick
+    Private Sub lblrefcond_dClick(sender As Object, e As EventArgs) Handles lblrefcond.DoubleClick
         sltcondition(txtrefpopulation)
     End Sub
 

@@ -720,7 +720,7 @@ Public Class var_ftransform
     ''' Runs on LostFocus despite its name. It accepts only an existing categorical variable and
     ''' fills the stratum box with its codes, comma-separated.
     ''' </summary>
-    Private Sub txtzsbyvar_TextChanged(sender As Object, e As EventArgs) Handles txtzsbyvar.LostFocus
+    Private Sub txtzsbyvar_LostFocus(sender As Object, e As EventArgs) Handles txtzsbyvar.LostFocus
         txtzsbyvar.Text = Trim(txtzsbyvar.Text.ToString.ToUpper)
         Dim cloc As Object
         If txtzsbyvar.Text > "" Then

@@ -1,7 +1,7 @@
 Public Class vchg_yvar
     Private thelstobj As Object, thetype As Integer
     Private theidx As Integer
-    Private Sub btnok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnsave.Click
+    Private Sub btnsave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnsave.Click
         ' Text before any colon is the family key, so "nb:negative binomial" gives "nb";
         ' lowercasing makes "Gamma" match "gamma" below.
         Dim m_fml As String = Split(cbxdist.Text, ":")(0).ToLower().Trim()

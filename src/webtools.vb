@@ -136,7 +136,7 @@ Public Class webtools
         End If
     End Sub
 
-    Private Sub menuOutputFiles_itemClick(sender As Object, e As ToolStripItemClickedEventArgs) Handles menuOutFiles.DropDownItemClicked
+    Private Sub menuOutFiles_itemClick(sender As Object, e As ToolStripItemClickedEventArgs) Handles menuOutFiles.DropDownItemClicked
         Dim outimage As String = menuOutFiles.Text.ToString.Trim & e.ClickedItem.Text.ToString.Trim
         MainFrame.ShowOutputFile(outimage, thePath, theFile)
     End Sub
