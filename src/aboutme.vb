@@ -61,18 +61,9 @@ Public Class aboutme
         End If
     End Sub
 
-    Private Sub txtRver_SelectedIndexChanged(sender As Object, e As EventArgs) Handles txtRver.SelectedIndexChanged
-        ' This checks against the bitness box; the choice is only kept when OK is pressed.
+    Private Sub txtRverOrOsbit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles txtRver.SelectedIndexChanged, txtosbit.SelectedIndexChanged
+        ' This checks the version and bitness boxes together; the choice is only kept when OK is pressed.
         Dim rb As String = a0.msdpath + "\R" + Trim(txtRver.Text.Replace(".", "")) + "\bin\" + Trim(txtosbit.Text)
-        If Not IO.Directory.Exists(rb) Then
-            MsgBox(rb + " not exist, must re-install R")
-            Exit Sub
-        End If
-    End Sub
-
-    Private Sub txtosbit_SelectedIndexChanged(sender As Object, e As EventArgs) Handles txtosbit.SelectedIndexChanged
-        Dim rb As String = a0.msdpath + "\R" + Trim(txtRver.Text.Replace(".", "")) + "\bin\" + Trim(txtosbit.Text)
-
         If Not IO.Directory.Exists(rb) Then
             MsgBox(rb + " not exist, must re-install R")
             Exit Sub
