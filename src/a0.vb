@@ -233,7 +233,8 @@ Public Class a0
         sr = New IO.StreamReader(wkpath & "\" & dstname, System.Text.Encoding.GetEncoding(rencode))
         tmpstr = "" : tmp = "" : tmpstr2 = ""
         On Error Resume Next
-        Do While tmp <> tstr(1)
+        ' The header ends at its end line, or at the end of a file that lacks one.
+        Do While tmp <> tstr(1) And sr.Peek <> -1
             tmp = sr.ReadLine().Trim()
             If Mid(tmp, 1, 14).Trim() = tstr(2) Then
                 tmpstr = Mid(tmp, 25).Trim()

@@ -6,6 +6,8 @@ Public Class d8_varstat
     Public strtdparm As String
     Public sasmacLsbName As String
     Private sltnvHt As Integer
+    ' The prefix with its dot, or "" for none, that the names in sltnv were built with.
+    Private sltnvpref As String = ""
     Private sortvname As Boolean = False
 
     Private Sub me_sizeChange(sender As Object, e As System.EventArgs) Handles MyBase.Resize
@@ -719,10 +721,10 @@ Public Class d8_varstat
         End If
         Dim ss As String = ""
         Dim ckss As String = ""
-        ' Output names are the prefix, a dot, then a suffix. The current prefix is read from the
-        ' first item, up to its first dot.
-        Dim tmpx As String = Split(sltnv.Items(0).ToString, ".")(0).ToUpper
+        ' Output names are the prefix, a dot, then a suffix, or the suffix alone without a prefix.
+        Dim tmpx As String = sltnvpref
         Dim tmpy As String = txtvpref.Text.ToUpper.Trim
+        If tmpy > "" Then tmpy = tmpy + "."
         ' Names and check states are collected as space-separated strings and matched back by
         ' position, so names must not contain spaces. The leading space lets Replace match only
         ' whole prefixes.
@@ -736,7 +738,8 @@ Public Class d8_varstat
             End If
         Next
         If tmpx <> tmpy Then
-            ss = Replace(ss, " " + tmpx + ".", " " + tmpy + ".")
+            ss = Replace(ss, " " + tmpx, " " + tmpy)
+            sltnvpref = tmpy
             sltnv.Items.Clear()
             Dim svntm() = Split(Trim(ss), " ")
             Dim svnck() = Split(Trim(ckss), " ")
@@ -762,10 +765,11 @@ Public Class d8_varstat
         ' Switch the prefix to the current text so these names match the ones initialnewvar builds
         ' next.
         If getCheckedNewVar > "" Then
-            Dim tmpx As String = Split(sltnv.Items(0).ToString, ".")(0).ToUpper
+            Dim tmpx As String = sltnvpref
             Dim tmpy As String = txtvpref.Text.ToUpper.Trim
+            If tmpy > "" Then tmpy = tmpy + "."
             If tmpx <> tmpy Then
-                getCheckedNewVar = Replace(getCheckedNewVar, " " + tmpx + ".", " " + tmpy + ".")
+                getCheckedNewVar = Replace(getCheckedNewVar, " " + tmpx, " " + tmpy)
             End If
         End If
 
@@ -795,6 +799,7 @@ Public Class d8_varstat
         If tmppv > "" Then
             tmppv = tmppv + "."
         End If
+        sltnvpref = tmppv
 
         sltnv.Items.Clear()
         ' With an empty time list the split yields one empty entry, so i below is 1.

@@ -647,7 +647,8 @@ Public Class dlm2Data
     End Sub
 
     Sub save2new()
-        On Error Resume Next
+        ' A file that cannot be written is reported, and nothing is handed on.
+        On Error GoTo L1
         Dim t0 As String = txtdelim
         Dim dlmrep As String = setDLMrep(t0)
 
@@ -728,6 +729,8 @@ Public Class dlm2Data
                     ' Prefixing the line counter makes it field 0, so dlm(k) lines up with lvw
                     ' column k, whose column 0 holds row numbers.
                     Dim dlm() As String = Split(i & txtdelim & str2, txtdelim)  ' i alread exclude the first blank line in the whole
+                    ' A short row gets empty cells, so later cells stay under their titles.
+                    ReDim Preserve dlm(nInputCol)
                     str3 = dlm(colssave(1))
                     For j = 2 To jsave
                         str3 = str3 & vbTab & dlm(colssave(j))
@@ -749,6 +752,7 @@ Public Class dlm2Data
                 writer.WriteLine(clexls)
                 Dim str4 As String = ""
                 For i = 0 To lvw.Items.Count - 1
+                    Do While lvw.Items(i).SubItems.Count <= nInputCol : lvw.Items(i).SubItems.Add("") : Loop
                     ' .Item(i).SubItems(0) is row number which is not is signing the tab delimited
                     str4 = lvw.Items(i).SubItems(colssave(1)).Text
                     For j = 2 To jsave
@@ -786,6 +790,9 @@ Public Class dlm2Data
         Else
             MsgBox("Error in reading the file!")
         End If
+        Exit Sub
+L1:
+        menuOfname.Text = "Writing " & outxlsname & " failed: " & Err.Description
     End Sub
 
     Private Sub menuFile_dropDownOpening(sender As Object, e As EventArgs) _

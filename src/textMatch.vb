@@ -294,6 +294,9 @@ L0:
             ' colReorder is set so row appending takes the mapped path.
             lvw.Columns.RemoveAt(sltcolumn)
             colReorder = True
+            ' The ID follows its column: deleting it unsets the ID, deleting one to its left moves it.
+            If sltcolumn = idcol Then id = "" : idcol = -1
+            If sltcolumn < idcol Then idcol = idcol - 1
             For x = 0 To lvw.Items.Count - 1
                 lvw.Items(x).SubItems.RemoveAt(sltcolumn)
             Next
@@ -301,6 +304,8 @@ L0:
         Else
             lvw2.Columns.RemoveAt(sltcolumn2)
             colReorder2 = True
+            If sltcolumn2 = idcol2 Then id2 = "" : idcol2 = -1
+            If sltcolumn2 < idcol2 Then idcol2 = idcol2 - 1
             For x = 0 To lvw2.Items.Count - 1
                 lvw2.Items(x).SubItems.RemoveAt(sltcolumn2)
             Next
@@ -905,8 +910,9 @@ L0:
         OpenFileDialog1.FileName = ""
         OpenFileDialog1.Title = "Save to a file"
         OpenFileDialog1.ShowDialog()
+        ' A cancelled dialog keeps the current output name.
+        If OpenFileDialog1.FileName.Trim = "" Then Exit Sub
         outxlsname = OpenFileDialog1.FileName.Trim
-        If outxlsname = "" Then Exit Sub
         ' A name with no extension gets ".xls" added. The file is then written at once.
         If fname2extension(outxlsname) = "" Then
             outxlsname = outxlsname & ".xls"

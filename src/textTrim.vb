@@ -805,7 +805,8 @@ L0:
         If outxlsname = "" Then setoutputfile()
         If outxlsname = "" Then Exit Sub
 
-        On Error Resume Next
+        ' A file that cannot be written is reported, not shown as done.
+        On Error GoTo L1
         Dim writelst As String
         Dim dataline(), dlmrep As String
         Dim do_line As Integer
@@ -929,6 +930,9 @@ L0:
             sw.Close()
         End If
         menuOfname.Text = menuOfname.Text & " Done!"
+        Exit Sub
+L1:
+        menuOfname.Text = menuOfname.Text & " Failed: " & Err.Description
     End Sub
 
     ''' <summary>

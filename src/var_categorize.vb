@@ -482,9 +482,9 @@ Public Class var_categorize
             ' variables.
             varray = Split(a0.vvidx, " ")
 
-            ' vnm and vlbl are declared with upper bound 50, so this loop fills at most 51
-            ' entries.
+            ' vnm and vlbl are sized to hold every selected variable.
             ntmpv = UBound(varray) + 1
+            ReDim vnm(UBound(varray)), vlbl(UBound(varray))
             For i = 0 To UBound(varray)
                 ' Records in a0.vtxt are Chr(0)-separated fields: 0 name, 1 level count, 2
                 ' tab-separated codes, 3 R statement, 4 label, 5 tab-separated value labels. The

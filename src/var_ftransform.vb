@@ -27,6 +27,7 @@ Public Class var_ftransform
         If Trim(a0.vvidx) <> "" Then
             Dim vlst() As String = Split(a0.vvidx, " ") 'get variable list (index)
             ntmpv = UBound(vlst) + 1
+            ReDim vnm(UBound(vlst)), vlbl(UBound(vlst))
             For j = 0 To UBound(vlst)
                 Dim tmpstr() As String = Split(a0.vtxt(CInt(vlst(j))), vbNullChar)
                 vnm(j) = tmpstr(0)
@@ -520,8 +521,8 @@ Public Class var_ftransform
                     Dim tmp = getdatefmt(cbxdatefmt)
                     Dim org As String = txtorigin2.Text.Trim
                     ' The origin is always parsed as %Y-%m-%d, so it must be typed in that form.
-                    ' The difference is rounded to 1 decimal.
-                    newname_ = "round(as.numeric(strptime(" + vname + ",""" & tmp & """)-strptime(""" & org & """,""%Y-%m-%d"")),1)"
+                    ' The difference is counted in days, whatever its size, and rounded to 1 decimal.
+                    newname_ = "round(as.numeric(strptime(" + vname + ",""" & tmp & """)-strptime(""" & org & """,""%Y-%m-%d""),units=""days""),1)"
                     newlbl_ = vlabel + " in Y-m-d "
                 Case "chknum2date"
                     Dim org As String = txtorigin.Text.Trim
@@ -636,9 +637,11 @@ Public Class var_ftransform
                         If cnt = 1 Then cout = ct Else cout = cout + vbTab + ct
                     End If
                 Next
-                ' Returns with the record already added and the dialog still open.
+                ' Returns with the record added as continuous (count and codes 0, as without a
+                ' search) and the dialog still open.
                 If cnt > 100 Then
                     MsgBox("> 100 categories found, not good for categorical")
+                    tmp(1) = 0 : tmp(2) = 0 : a0.vtxt(a0.nnv) = Join(tmp, vbNullChar)
                     Exit Sub
                 End If
                 ' Replaces the placeholder count and codes with the codes found.

@@ -7,14 +7,14 @@ Public Class var_recode
         Dim nc1 As Integer
         nc1 = lstoldcode.Items.Count
         Dim vname As String, vvcmd As String, cmdn As String, cmdo As String
-        Dim newcode(20) As String, strnew, oldcode, oneoncode, oneoldcode As String
+        Dim newcode(nc1) As String, strnew, oldcode, oneoncode, oneoldcode As String
 
         oldcode = lstoldcode.Items(0).ToString.Trim
         oneoncode = lstnewcode.Items(0).ToString.Trim
         strnew = oldcode
         oneoldcode = oneoncode
         ' "." in the list stands for missing and is written to R as NA.
-        If oneoncode = "." Then oneoncode = "NA"
+        If oneoncode = "." Then oneoncode = "NA" : oneoldcode = "NA"
         ' The distinct-code list holds the codes unquoted, as they are compared below.
         newcode(1) = oneoncode
         ' Codes that are neither numeric nor NA are quoted as R strings.
@@ -31,10 +31,12 @@ Public Class var_recode
         Dim found As Integer
         Dim ntmpcode As Integer = 1, i As Integer = 0
 
-        ' Seeds the distinct-code list with the first new code that is not NA.
-        While newcode(1) = "NA" And i < nc1
+        ' Seeds the distinct-code list with the first new code that is not NA or a dot; when all
+        ' are, it holds NA.
+        While newcode(1) = "NA" And i < nc1 - 1
             i = i + 1
             newcode(1) = lstnewcode.Items(i).ToString.Trim
+            If newcode(1) = "." Then newcode(1) = "NA"
         End While
 
         Dim onum1 As Boolean = True, onum2 As Boolean = True
@@ -42,7 +44,7 @@ Public Class var_recode
             tmpcode = lstoldcode.Items(i).ToString.Trim
             If Not IsNumeric(tmpcode) And tmpcode <> "NA" Then onum1 = False
             tmpcode = lstnewcode.Items(i).ToString.Trim
-            If Not IsNumeric(tmpcode) And tmpcode <> "NA" Then onum2 = False
+            If Not IsNumeric(tmpcode) And tmpcode <> "NA" And tmpcode <> "." Then onum2 = False
         Next
         For i = 1 To nc1 - 1
 
@@ -242,6 +244,7 @@ Public Class var_recode
         End If
         Dim vidx() As String = Split(a0.vvidx, " ")
         ntmpv = UBound(vidx) + 1
+        ReDim vnm(UBound(vidx)), vlbl(UBound(vidx))
         Dim sc As String = ""
         For i As Integer = 0 To UBound(vidx)
             ' vvidx holds space-separated record indices. All chosen variables must share the same

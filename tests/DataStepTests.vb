@@ -349,6 +349,10 @@ Public Class DataStepTests
                    AddTimes(d8, "0:2")
                    d8.txtvpref.Text = "BP"
                    d8.sltnv.SetItemChecked(2, True)
+                   'with the prefix cleared the names stand alone; typed again, it names them again
+                   d8.txtvpref.Text = ""
+                   Assert.Equal("SLOPE+ SE P+", Outputs(d8))
+                   d8.txtvpref.Text = "BP"
                    Assert.Equal("BP.SLOPE+ BP.SE BP.P+", Outputs(d8))
                    d8.btnOK.PerformClick()
                    Dim saved As String = Rec("ID SEX AGE", "", "0 1 2", "BP", "REG", "Time", "BP.SLOPE BP.P", "data_BP")

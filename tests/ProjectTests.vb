@@ -253,6 +253,11 @@ Public Class ProjectTests
                    Assert.EndsWith("study.dst exist, do you want to overwrite it?", UI.Messages.Last())
                    Assert.Equal({"PROJ2", "study", "3"}, {F.MainFrame.txtprojname.Text, F.a0.ssdname, F.MainFrame.txtnvar.Text})
                    Assert.False(IsOpen(GetType(Global.RenvaVex.a1_newproject)))
+
+                   'a .dst cut short before its header ends is read to its end, not on and on
+                   Dim a As Global.RenvaVex.a0 = F.a0
+                   File.WriteAllLines(Path.Combine(d, "study.dst"), File.ReadAllLines(Path.Combine(d, "data.dst")).Take(5))
+                   Assert.True(Threading.Tasks.Task.Run(Function() a.readdst(True)).Wait(10000))
                End Sub)
     End Sub
 

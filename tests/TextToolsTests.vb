@@ -126,6 +126,10 @@ Public Class TextToolsTests
                    ClickColumn(tt.lvw, 3, "Change column title")
                    Assert.Equal(T("id|name|pts", "1|Smith J|90", "2|Lee|85", "3|Wong|77"), SaveTrim(tt, Path.Combine(d, "out.xls")))
                    Assert.Equal("Output records: 3", tt.outRecords.Text)
+                   'a file that cannot be made is reported
+                   Reply(Path.Combine(d, "no", "out.xls"))
+                   tt.menuOfname.PerformClick()
+                   Assert.StartsWith("Writing " & Path.Combine(d, "no", "out.xls") & " Failed", tt.menuOfname.Text)
                    tt.Close()
                End Sub)
     End Sub
@@ -267,6 +271,14 @@ Public Class TextToolsTests
                    tm.btnsave.PerformClick()
                    Assert.Equal(T("*ID|age", "B2|41", "c3|25"), File.ReadAllLines(Path.Combine(d, "f1_new.xls")))
                    Assert.Contains(Path.Combine(d, "f1_new.xls") & " save!", UI.Messages)
+                   'the ID follows its column when a column to its left is deleted
+                   Reply(Write(d, "h1.txt", "n" & vbTab & "ID" & vbTab & "age" & vbLf & "1" & vbTab & "a1" & vbTab & "30" & vbLf & "2" & vbTab & "c3" & vbTab & "25" & vbLf))
+                   Menu(tm.menuFile1, tm.btnopen1)
+                   ClickColumn(tm.lvw, 1, "Set as primary ID")
+                   ClickColumn(tm.lvw, 0, "Delete this column")
+                   Menu(tm.menuFile1, tm.matchkeep1)
+                   tm.btnsave.PerformClick()
+                   Assert.Equal(T("*ID|age", "c3|25"), File.ReadAllLines(Path.Combine(d, "h1_new.xls")))
                    tm.Close()
                End Sub)
     End Sub
@@ -381,6 +393,11 @@ Public Class TextToolsTests
                    Reply(Path.Combine(d, "out"))
                    tm.txtoutfname.PerformClick()
                    Assert.Equal(T("ID|age|V1|V2", "A1|30|7|x", "A2|41|9|y"), File.ReadAllLines(Path.Combine(d, "out.xls")))
+                   'a cancelled output name keeps the one before
+                   Reply(New String() {Nothing})
+                   tm.txtoutfname.PerformClick()
+                   tm.btnsave.PerformClick()
+                   Assert.Contains(Path.Combine(d, "out.xls") & " save!", UI.Messages)
                    tm.Close()
                End Sub)
     End Sub
@@ -510,13 +527,18 @@ Public Class TextToolsTests
                    Dim d As String = NewDir()
                    F.a0.wkpath = d : F.a0.projname = "p"
                    Dim dd As dlm2Data = Dlm("", 1)
-                   Clipboard.SetText("a" & vbTab & "b" & vbLf & "1" & vbTab & "2" & vbLf & "3" & vbTab & "4")
+                   Clipboard.SetText("a" & vbTab & "b" & vbLf & "1" & vbTab & "2" & vbLf & "3" & vbTab & "4" & vbLf & "5")
                    Menu(dd.menuFile, dd.menuPaste)
-                   Assert.Equal(3, dd.lsttxtline.Items.Count)
+                   Assert.Equal(4, dd.lsttxtline.Items.Count)
                    Pick(dd.lsttxtline, 0) : dd.getVarname.PerformClick()
                    Pick(dd.lsttxtline, 1) : dd.getObs1.PerformClick()
                    Menu(dd.menuFile, dd.menuSave2)
-                   Assert.Equal(T("a|b", "1|2", "3|4"), File.ReadAllLines(Path.Combine(d, "p_tmpadd.xls")))
+                   Assert.Equal(T("a|b", "1|2", "3|4", "5|"), File.ReadAllLines(Path.Combine(d, "p_tmpadd.xls")))
+                   'a file that cannot be made is reported
+                   Reply("no/x.xls")
+                   dd.menuOfname.PerformClick()
+                   Menu(dd.menuFile, dd.menuSave2)
+                   Assert.StartsWith("Writing no/x.xls failed", dd.menuOfname.Text)
                    dd.Close()
                End Sub)
     End Sub
@@ -569,7 +591,7 @@ Public Class TextToolsTests
                    Dim d As String = NewDir()
                    Dim text As New System.Text.StringBuilder("Big file" & vbLf & "id,txt" & vbLf)
                    For k As Integer = 1 To 21000
-                       text.Append(k & ",""" & New String("a"c, 40) & """" & vbLf)
+                       text.Append(k & If(k = 3, "", ",""" & New String("a"c, 40) & """") & vbLf)
                    Next
                    UI.Answers.Enqueue(DialogResult.No)
                    Dim dd As dlm2Data = Dlm(Write(d, "big.csv", text.ToString), 1)
@@ -581,6 +603,7 @@ Public Class TextToolsTests
                    dd.menuSave.PerformClick()
                    Dim out() As String = File.ReadAllLines(Path.Combine(d, "big_new.xls"))
                    Assert.Equal({"id", "1", "2", "3", "4", "5"}, out.Select(Function(l) l.Split(vbTab)(0)).ToArray())
+                   Assert.Equal("3" & vbTab, out(3))
                    Assert.Equal("Output records: 5", dd.outRecords.Text)
                    dd.Close()
                End Sub)

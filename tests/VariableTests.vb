@@ -334,6 +334,15 @@ Public Class VariableTests
                    Highlight("SEX", "AGE")
                    Assert.True(OpenByMenu("var_recode").IsDisposed)
                    Assert.Equal({"Original coding not same, please only selct one variable!"}, UI.Messages)
+
+                   'more than 51 highlighted variables
+                   For k As Integer = 1 To 52
+                       AddRecord("S" & k & "|2|1\t2|S" & k & "<- SEX|Sex|Man\tWoman")
+                   Next
+                   Highlight(Enumerable.Range(1, 52).Select(Function(k) "S" & k).ToArray())
+                   Assert.Equal("*", CType(OpenByMenu("var_categorize"), var_categorize).lbloldvname.Text)
+                   Assert.Equal("*", CType(OpenByMenu("var_ftransform"), var_ftransform).lbloldname.Text)
+                   Assert.Equal("*", CType(OpenByMenu("var_recode"), var_recode).lbloldname.Text)
                End Sub)
     End Sub
 
@@ -450,6 +459,25 @@ Public Class VariableTests
                    rc.lstall.SelectedItem = "AGE"
                    rc.btnsave.PerformClick()
                    Assert.Equal("SEX.NEW|2|0\t1|tmp.newcode <- round(tapply(AGE,SEX,median),3);SEX.NEW<- recodevar(SEX,c(1,2),tmp.newcode);rm(tmp.newcode)|Sex NEW|0\t1", Rec(7))
+
+                   'every code to missing; a dot among the new codes is NA and leaves the other codes numbers; more than 20 new codes
+                   Highlight("SEX")
+                   rc = OpenByMenu("var_recode")
+                   pick(0, "NA") : pick(1, "NA")
+                   rc.btnsave.PerformClick()
+                   Assert.Equal("SEX.NEW1|1|NA|SEX.NEW1<- recodevar(SEX,c(1,2),c(NA,NA))|Sex NEW|NA", Rec(8))
+                   AddRecord("DOT|3|1\t.\t2|DOT<- AGE|Dotted|1\t.\t2")
+                   Highlight("DOT")
+                   rc = OpenByMenu("var_recode")
+                   pick(0, ".")
+                   rc.btnsave.PerformClick()
+                   Assert.StartsWith("DOT.NEW|1|2|", Rec(10))
+                   Assert.EndsWith(",c(NA,NA,2))|Dotted NEW|2", Rec(10))
+                   Dim codes As String = String.Join("\t", Enumerable.Range(1, 22))
+                   AddRecord("MANY|22|" & codes & "|MANY<- AGE|Many|" & codes)
+                   Highlight("MANY")
+                   CType(OpenByMenu("var_recode"), var_recode).btnsave.PerformClick()
+                   Assert.StartsWith("MANY.NEW|22|1\t10\t11", Rec(12))
                End Sub)
     End Sub
 
@@ -471,6 +499,9 @@ Public Class VariableTests
                    Assert.Equal("ifelse(AGE>=0, sqrt(AGE), NA)", expr("chklog", Sub(ft) ft.chksqrt.Checked = True))
                    Assert.Equal("", expr("chksqrt", Sub(ft) ft.chksqrt.Checked = False))
                    Assert.Equal("round(AGE,digit=1)", expr("chkround", Sub(ft) Return))
+                   'in days, even when a date lies within a day of the origin
+                   Assert.Equal("round(as.numeric(strptime(AGE,""%Y-%m-%d"")-strptime(""1899-12-30"",""%Y-%m-%d""),units=""days""),1)",
+                                expr("chkdate2num", Sub(ft) ft.cbxdatefmt.Text = "1999-1-21"))
                    Assert.Equal("paste(substr(rep(paste(rep(""0"", 6), collapse = """"), length(AGE)), 1, pmax(nchar(AGE),6) - nchar(AGE)), AGE, sep = """")", expr("chk2str", Sub(ft) Return))
                    Assert.Equal("1+(5-1)*scale(AGE,center=min(AGE,na.rm=TRUE),scale=diff(range(AGE,na.rm=TRUE)))",
                                 expr("chkrescale", Sub(ft)
