@@ -50,6 +50,7 @@ End Class
 ''' SortOrder here resolves to System.Windows.Forms.SortOrder. String comparison puts "10" before
 ''' "9", so numeric columns need ListViewNumericSort.
 ''' Trimmed texts compare ordinally, as VB's = < > do, so textMatch's ID walks agree with this order.
+''' A cell that a short row lacks compares as empty text.
 ''' </summary>
 Public Class ListViewStringSort
     Implements System.Collections.IComparer
@@ -74,8 +75,8 @@ Public Class ListViewStringSort
         If mSortColumn = 0 Then
             retval = String.CompareOrdinal(lvi1.Text.Trim, lvi2.Text.Trim)
         Else
-            retval = String.CompareOrdinal(lvi1.SubItems(mSortColumn).Text.Trim, _
-            lvi2.SubItems(mSortColumn).Text.Trim)
+            retval = String.CompareOrdinal(If(mSortColumn < lvi1.SubItems.Count, lvi1.SubItems(mSortColumn).Text.Trim, ""), _
+            If(mSortColumn < lvi2.SubItems.Count, lvi2.SubItems(mSortColumn).Text.Trim, ""))
         End If
         If (mSortOrder = SortOrder.Descending) Then
             Return -retval
@@ -86,7 +87,7 @@ Public Class ListViewStringSort
 End Class
 
 ''' <summary>
-''' Cells that IsNumeric rejects compare as 9999999. In ascending order they follow every smaller
+''' Cells that IsNumeric rejects, or that a short row lacks, compare as 9999999. In ascending order they follow every smaller
 ''' number, and in descending order they come first.
 ''' </summary>
 Public Class ListViewNumericSort
@@ -123,11 +124,11 @@ Public Class ListViewNumericSort
             ' Compare them.
             retval = Decimal.Compare(fl1, fl2)
         Else
-            If IsNumeric(lvi1.SubItems(mSortColumn).Text) Then
+            If mSortColumn < lvi1.SubItems.Count AndAlso IsNumeric(lvi1.SubItems(mSortColumn).Text) Then
                 fl1 = CDec(lvi1.SubItems(mSortColumn).Text)
             Else : fl1 = 9999999
             End If
-            If IsNumeric(lvi2.SubItems(mSortColumn).Text) Then
+            If mSortColumn < lvi2.SubItems.Count AndAlso IsNumeric(lvi2.SubItems(mSortColumn).Text) Then
                 fl2 = CDec(lvi2.SubItems(mSortColumn).Text)
             Else : fl2 = 9999999
             End If

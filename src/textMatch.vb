@@ -229,8 +229,8 @@ L0:
         ' take no arguments and read them when an item is chosen.
         sltcolumn = columnClicked
         curlvw = 1
-        ' The date sort is offered only when the first row's cell in this column parses as a date.
-        isDateCol = IsDate(lvw.Items.Item(0).SubItems(sltcolumn).Text)
+        ' The date sort is offered only when the first row has a cell in this column that parses as a date.
+        isDateCol = sltcolumn < lvw.Items.Item(0).SubItems.Count AndAlso IsDate(lvw.Items.Item(0).SubItems(sltcolumn).Text)
         colmenu = New ContextMenuStrip
 
         If sltcolumn >= 0 Then
@@ -262,7 +262,7 @@ L0:
 
         sltcolumn2 = columnClicked
         curlvw = 2
-        isDateCol = IsDate(lvw2.Items.Item(0).SubItems(sltcolumn2).Text)
+        isDateCol = sltcolumn2 < lvw2.Items.Item(0).SubItems.Count AndAlso IsDate(lvw2.Items.Item(0).SubItems(sltcolumn2).Text)
         colmenu = New ContextMenuStrip
 
         If sltcolumn2 >= 0 Then
@@ -290,7 +290,7 @@ L0:
         Dim x As Integer
 
         If curlvw = 1 Then
-            ' The same index is removed from every row so the cells stay under their headers.
+            ' The same index is removed from every row that has it so the cells stay under their headers.
             ' colReorder is set so row appending takes the mapped path.
             lvw.Columns.RemoveAt(sltcolumn)
             colReorder = True
@@ -298,7 +298,7 @@ L0:
             If sltcolumn = idcol Then id = "" : idcol = -1
             If sltcolumn < idcol Then idcol = idcol - 1
             For x = 0 To lvw.Items.Count - 1
-                lvw.Items(x).SubItems.RemoveAt(sltcolumn)
+                If sltcolumn < lvw.Items(x).SubItems.Count Then lvw.Items(x).SubItems.RemoveAt(sltcolumn)
             Next
 
         Else
@@ -307,7 +307,7 @@ L0:
             If sltcolumn2 = idcol2 Then id2 = "" : idcol2 = -1
             If sltcolumn2 < idcol2 Then idcol2 = idcol2 - 1
             For x = 0 To lvw2.Items.Count - 1
-                lvw2.Items(x).SubItems.RemoveAt(sltcolumn2)
+                If sltcolumn2 < lvw2.Items(x).SubItems.Count Then lvw2.Items(x).SubItems.RemoveAt(sltcolumn2)
             Next
         End If
 

@@ -306,7 +306,7 @@ Public Class TextToolsTests
         UI.Run(Sub()
                    Dim d As String = NewDir()
                    Dim tm As textMatch = OpenMatch(Write(d, "f1.txt", "ID" & vbTab & "age" & vbLf & "A1" & vbTab & "30" & vbLf & "A2" & vbTab & "41" & vbLf & "A3" & vbTab & "25" & vbLf),
-                                                   Write(d, "f2.txt", "ID" & vbTab & "score" & vbLf & "A2" & vbTab & "7" & vbLf & "A3" & vbTab & "9" & vbLf & "A4" & vbTab & "5" & vbLf))
+                                                   Write(d, "f2.txt", "ID" & vbTab & "score" & vbLf & "A0" & vbLf & "A2" & vbTab & "7" & vbLf & "A3" & vbTab & "9" & vbLf & "A4" & vbTab & "5" & vbLf))
                    SetIds(tm)
                    UI.OnDialog = Function(fm As Form)
                                      If TypeOf fm IsNot matchsetting Then Return False
@@ -316,6 +316,14 @@ Public Class TextToolsTests
                    Menu(tm.menuFile1, tm.matchcombine1)
                    tm.btnsave.PerformClick()
                    Assert.Equal(T("*ID|age|score", "A1|30| ", "A2|41|7", "A3|25|9"), File.ReadAllLines(Path.Combine(d, "f1_new.xls")))
+                   'the unmatched row is short: its missing cell sorts last and is passed over when the column goes
+                   ClickColumn(tm.lvw, 2, "Sort by this column (as string)")
+                   ClickColumn(tm.lvw, 2, "Sort by this column (as numeric)")
+                   ClickColumn(tm.lvw, 2, "Delete this column")
+                   tm.btnsave.PerformClick()
+                   Assert.Equal(T("*ID|age", "A2|41", "A3|25", "A1|30"), File.ReadAllLines(Path.Combine(d, "f1_new.xls")))
+                   ClickColumn(tm.lvw2, 1, "Delete this column")
+                   Assert.Equal({"A0", "A2", "A3", "A4"}, Rows(tm.lvw2))
                    tm.Close()
                End Sub)
     End Sub
