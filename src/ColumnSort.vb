@@ -87,8 +87,8 @@ Public Class ListViewStringSort
 End Class
 
 ''' <summary>
-''' Cells that IsNumeric rejects, or that a short row lacks, compare as 9999999. In ascending order they follow every smaller
-''' number, and in descending order they come first.
+''' Cells that IsNumeric rejects, or that a short row lacks, compare as 9999999. In ascending
+''' order they follow every smaller number, and in descending order they come first.
 ''' </summary>
 Public Class ListViewNumericSort
     Implements System.Collections.IComparer
